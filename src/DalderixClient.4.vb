@@ -77,7 +77,7 @@ Partial Public Class DalderixClient
 
         Try
             '-----------Lang file config----------------
-            If System.IO.File.Exists(OpenDataDirTemp & "\" & "DalderixFTPClentSetLang.txt") = False Then
+            If System.IO.File.Exists((OpenDataDirTemp & "\" & "DalderixFTPClentSetLang.txt").Replace("\", "/")) = False Then
                 file = New System.IO.StreamWriter(OpenDataDirTemp & "\" & "DalderixFTPClentSetLang.txt", False, System.Text.Encoding.UTF8)
                 Dim regKey As OpenNETCF.Win32.RegistryKey = OpenNETCF.Win32.Registry.LocalMachine.OpenSubKey("MUI", False)
                 If regKey Is Nothing Then
@@ -133,7 +133,7 @@ Partial Public Class DalderixClient
 
 
         '-----------Screenset file config----------------
-        If System.IO.File.Exists(OpenDataDirTemp & "\" & "DalderixFTPClentScreenset.txt") = False Then
+        If System.IO.File.Exists((OpenDataDirTemp & "\" & "DalderixFTPClentScreenset.txt").Replace("\", "/")) = False Then
             file = New System.IO.StreamWriter(OpenDataDirTemp & "\" & "DalderixFTPClentScreenset.txt", False, System.Text.Encoding.UTF8)
             ' This is the default settings line with caret-separated fields. In order they go to
             ' TextBox1 to TextBox4: host, port, user, password.

@@ -291,7 +291,7 @@ Partial Public Class DalderixClient
     Private Sub MenuItem21_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem21.Click
         Dim ObjIn As IO.StreamWriter
         Dim s1 As String = OpenDataDirTemp & "\PurchaseEmail.txt"
-        If Not (IO.File.Exists(s1)) Then
+        If Not (IO.File.Exists(s1.Replace("\", "/"))) Then
             ObjIn = New IO.StreamWriter(s1, False, Encoding.UTF8)
             ObjIn.WriteLine("www.ftpvendor.example")
             ObjIn.Close()

@@ -15,17 +15,17 @@ Partial Public Class DalderixClient
 
         ' Each list file is created only when missing, so values saved later are never
         ' overwritten here.
-        If File.Exists(OpenDataDirTemp & "\ClientIPAddressData.txt") = False Then
+        If File.Exists((OpenDataDirTemp & "\ClientIPAddressData.txt").Replace("\", "/")) = False Then
             Dim RsW As StreamWriter = New StreamWriter(OpenDataDirTemp & "\ClientIPAddressData.txt", False, System.Text.Encoding.UTF8)
             RsW.WriteLine("," & "ftp.microsoft.com" & ",ftp.apple.com,ftp.demo-server.example,192.168.1.5,192.168.1.2,194.71.11.70,203.0.113.71,128.252.19.2,")
             RsW.Close()
         End If
-        If File.Exists(OpenDataDirTemp & "\ClientUserIDData.txt") = False Then
+        If File.Exists((OpenDataDirTemp & "\ClientUserIDData.txt").Replace("\", "/")) = False Then
             Dim RsW As StreamWriter = New StreamWriter(OpenDataDirTemp & "\ClientUserIDData.txt", False, System.Text.Encoding.UTF8)
             RsW.WriteLine("," & "admin" & ",anonymous,supervisor,")
             RsW.Close()
         End If
-        If File.Exists(OpenDataDirTemp & "\ClientPasswordData.txt") = False Then
+        If File.Exists((OpenDataDirTemp & "\ClientPasswordData.txt").Replace("\", "/")) = False Then
             Dim RsW As StreamWriter = New StreamWriter(OpenDataDirTemp & "\ClientPasswordData.txt", False, System.Text.Encoding.UTF8)
             RsW.WriteLine("," & "12345" & ",34567,")
             RsW.Close()
@@ -39,7 +39,7 @@ Partial Public Class DalderixClient
         Dim TFF As Font
         Dim Dn1 As Integer
 
-        If File.Exists(Strt1) Then
+        If File.Exists(Strt1.Replace("\", "/")) Then
             Dim RsRead As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
             FileLenght = CInt(RsRead.BaseStream.Length)
             RsRead.Close()
@@ -568,7 +568,7 @@ loop3:
         Strt3 = "," & Strt2 & ","
 
         Dim RsW As StreamWriter
-        If File.Exists(Strt1) = False Then
+        If File.Exists(Strt1.Replace("\", "/")) = False Then
             RsW = New StreamWriter(Strt1, False, System.Text.Encoding.UTF8)
             RsW.WriteLine(Strt3)
             RsW.Close()

@@ -244,7 +244,7 @@ Public Class DataDraw1
 
                         End If
 
-                        mybmp1 = New Bitmap(str2)
+                        mybmp1 = New Bitmap(str2.Replace("\", "/"))
 
                         graph1.DrawImage(mybmp1, 1 + 0, (iEntry * slotno) + 20 + 1)
                     Else
@@ -267,7 +267,7 @@ Public Class DataDraw1
                         Arraylist1.Clear()
 
                         str2 = OpenDataDirData & "\directorybmp.jpg"
-                        mybmp1 = New Bitmap(str2)
+                        mybmp1 = New Bitmap(str2.Replace("\", "/"))
 
                         graph1.DrawImage(mybmp1, 1 + 0, (iEntry * slotno) + 20 + 1)
 
@@ -336,7 +336,7 @@ Public Class DataDraw1
                         End If
                         Arraylist1.Clear()
 
-                        If File.Exists(str2) Then
+                        If File.Exists(str2.Replace("\", "/")) Then
                             Ret = New Rectangle(16 * 13, (iEntry * slotno) + 20 + 1, 16, 16)
                             Try
                                 Fs1 = New System.IO.FileStream(str2, System.IO.FileMode.Open, FileAccess.Read)
@@ -348,7 +348,7 @@ Public Class DataDraw1
                                     graph1.DrawImage(img1, Ret, rect1, GraphicsUnit.Pixel)
                                 Else
 
-                                    mybmp1 = New Bitmap(OpenDataDirData & "\morethan10016.jpg")
+                                    mybmp1 = New Bitmap((OpenDataDirData & "\morethan10016.jpg").Replace("\", "/"))
                                     graph1.DrawImage(mybmp1, 16 * 13, (iEntry * slotno) + 20 + 1)
                                 End If
 

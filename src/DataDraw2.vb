@@ -242,7 +242,7 @@ Public Class DataDraw2
                         End If
                         ' Icons are loaded from the Data folder for every row, and a missing file
                         ' makes the Bitmap constructor throw.
-                        Bmp2 = New Bitmap(ReadFileS)
+                        Bmp2 = New Bitmap(ReadFileS.Replace("\", "/"))
                         gfsf.DrawImage(Bmp2, 1, (RowNO1 * looper) + 21)
                         Try
                         Catch ex As Exception
@@ -272,7 +272,7 @@ Public Class DataDraw2
 
                         ReadFileS = Module1.OpenDataDirData & "\directorybmp.jpg"
 
-                        Bmp2 = New Bitmap(ReadFileS)
+                        Bmp2 = New Bitmap(ReadFileS.Replace("\", "/"))
                         gfsf.DrawImage(Bmp2, 1, (RowNO1 * looper) + 21)
                         Try
 
