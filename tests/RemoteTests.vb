@@ -1,0 +1,73 @@
+' The remote lists against a real FTP server on loopback (pyftpdlib).
+<Collection("Program")>
+Public Class RemoteTests
+
+    <Fact>
+    Public Sub LoginListsTheServerAndAWrongPasswordKeepsTheServersReply()
+        Using Server As New FtpServer(NewFolder("a.txt", "sub/")), Form = StartForm()
+            LoginBoxes(Form, Server.Port, "user", "pass")
+            Module1.AryFile1 = New ArrayList
+            Form.ReadHost(0)
+            Assert.Equal(1S, Module1.Run3)
+            Assert.Equal(0, RowOf(Module1.AryFile1, "fa.txt"))
+            Assert.Equal(1, RowOf(Module1.AryFile1, "dsub"))
+            Form.TextBox4.Text = "wrong"
+            Module1.AryFile1 = New ArrayList
+            Form.ReadHost(0)
+            Assert.Empty(Module1.AryFile1)
+            Assert.Equal("530 Authentication failed.", Form.MessageString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChangDirListsAFoldersFilesAndSubfoldersAsRecords()
+        Using Server As New FtpServer(NewFolder("sub/", "sub/inner.txt", "sub/deeper/")), Form = StartForm()
+            LoginBoxes(Form, Server.Port, "user", "pass")
+            Module1.AryFile1 = New ArrayList
+            Form.ReadHost(0)
+            Form.ChangDir("\sub", "sub")
+            Module1.AryFile1.Sort()
+            Assert.StartsWith("a..^", Module1.AryFile1(0))
+            Assert.EndsWith("^\sub^", Module1.AryFile1(0))
+            Assert.Matches("^ddeeper\^[^^]*\^\d+\^\\sub\^$", Module1.AryFile1(1))
+            Assert.Matches("^finner\.txt\^[^^]*\^24\^\\sub\^$", Module1.AryFile1(2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RenameAndCreateDirectoryChangeTheServersFolder()
+        Using Server As New FtpServer(NewFolder("a.txt", "sub/")), Form = StartForm()
+            LoginBoxes(Form, Server.Port, "user", "pass")
+            Assert.Equal("", Click(Form.MenuItem18))
+            Tap(Form.PictureBox2, 1)
+            Form.MenuItem29.PerformClick()
+            Assert.True(Form.Panel4.Visible)
+            Assert.Equal("a.txt", Form.TextBox9.Text)
+            Form.TextBox9.Text = "b.txt"
+            Assert.Equal("", Click(Form.MenuItem36))
+            Assert.True(File.Exists(Path.Combine(Server.Root, "b.txt")))
+            Assert.False(File.Exists(Path.Combine(Server.Root, "a.txt")))
+            Assert.Equal(1, RowOf(Module1.AryFile1, "fb.txt"))
+
+            Form.MenuItem32.PerformClick()
+            Form.TextBox9.Text = "made"
+            Assert.Equal("", Click(Form.MenuItem36))
+            Assert.True(Directory.Exists(Path.Combine(Server.Root, "made")))
+            Assert.True(Form.Panel2.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RefusedRemoveDirectorySetsRuner()
+        Using Server As New FtpServer(NewFolder("empty/"), writable:=False), Form = StartForm()
+            LoginBoxes(Form, Server.Port, "user", "pass")
+            Click(Form.MenuItem18)
+            Tap(Form.PictureBox2, 0)
+            Assert.Equal(1, Module1.AryFile1.Count)
+            Assert.Contains("Access is denied|", Click(Form.MenuItem33))
+            Assert.Equal(1S, Module1.RUNER)
+            Assert.True(Directory.Exists(Path.Combine(Server.Root, "empty")))
+        End Using
+    End Sub
+
+End Class
