@@ -1,0 +1,222 @@
+Imports System.IO
+Imports System.Text
+
+Partial Public Class DalderixClient
+    Inherits System.Windows.Forms.Form
+
+#Region "Transfer"
+
+    ''' <summary>
+    ''' Connect: logs in with the login screen's boxes, saves them to the pick lists and shows the
+    ''' remote and local lists. An expired trial does not connect.
+    ''' </summary>
+    Private Sub MenuItem18_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
+        If NoReg = 2 Then
+            Filler = FillerSeqNoAdd("expired", ThisYear)
+            MsgBox(Filler, , Smes1)
+            Exit Sub
+        End If
+        Try
+            AryFile1 = New ArrayList
+            ReadHost(0)
+            If m_bLoggedIn = False Then
+                Throw New IOException(MessageString)
+            End If
+        Catch ex As Exception
+            ShowWaitCursor1()
+            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
+            MsgBox(Filler, , Smes1)
+            Exit Sub
+        End Try
+
+        WriteUnitData(OpenDataDirTemp & "\ClientIPAddressData.txt", TextBox1.Text)
+        WriteUnitData(OpenDataDirTemp & "\ClientUserIDData.txt", TextBox3.Text)
+        WriteUnitData(OpenDataDirTemp & "\ClientPasswordData.txt", TextBox4.Text)
+
+        FillerS3 = m_sRemoteHost
+        FillerS4 = FillerSeqNoAdd("Local", ThisYear)
+        AryFile1.Sort()
+        ReDim FillerSortby1(AryFile1.Count - 1)
+        CountdA1 = 0
+        UpButtomA = 0
+        Bmp2 = New Bitmap(448, 128)
+        LineNOa1 = 1
+        InitDraw31()
+        ReadLocal()
+
+        Panel1.Visible = False
+        Panel2.Location = New Point(0, 0)
+        Panel2.Visible = True
+        MenuItem20.Text = FillerSeqNoAdd("Done", ThisYear)
+        MenuItem23.Text = FillerSeqNoAdd("Menu", ThisYear)
+        MenuItem24.Text = FillerSeqNoAdd("Download", ThisYear)
+        MenuItem12.Text = FillerSeqNoAdd("File", ThisYear)
+        MenuItem34.Text = FillerSeqNoAdd("All selected", ThisYear)
+        MenuItem35.Text = FillerSeqNoAdd("All unselected", ThisYear)
+        MenuItem11.Text = FillerSeqNoAdd("Upload", ThisYear)
+        MenuItem3.Text = FillerSeqNoAdd("All selected", ThisYear)
+        MenuItem5.Text = FillerSeqNoAdd("All unselected", ThisYear)
+        MenuItem8.Text = FillerSeqNoAdd("View image(>= 100K)", ThisYear)
+        MenuItem26.Text = FillerSeqNoAdd("Delete", ThisYear)
+        MenuItem29.Text = FillerSeqNoAdd("ReName", ThisYear)
+        MenuItem32.Text = FillerSeqNoAdd("Createdirectory", ThisYear)
+        MenuItem33.Text = FillerSeqNoAdd("RemoveDirectory", ThisYear)
+        Me.Menu = MainMenu4
+        ShowWaitCursor1()
+    End Sub
+
+    ''' <summary>
+    ''' Download: every marked remote file goes into the current local folder FillerDir.
+    ''' </summary>
+    Private Sub MenuItem24_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
+        Dim A As Int32
+        Dim B As Int32 = 0
+        Dim T1 As String
+        ShowWaitCursor()
+        Try
+            RUNER = 0
+            For A = 0 To AryFile1.Count - 1
+                T1 = AryFile1(A)
+                If FillerSortby1(A) = 1 And T1.Substring(0, 1) = "f" Then
+                    T1 = T1.Substring(1, T1.IndexOf("^") - 1)
+                    If FillerDir = "\" Then
+                        DownloadFile(T1, "\" & T1)
+                    Else
+                        DownloadFile(T1, FillerDir & "\" & T1)
+                    End If
+                    B += 1
+                End If
+            Next
+            If B = 0 Then
+                ShowWaitCursor1()
+                Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
+                MsgBox(Filler, , Smes1)
+                Exit Sub
+            End If
+            If FillerDir = "\" Then
+                ReadLocal()
+            Else
+                OPenDir(FillerDir)
+            End If
+            TransferDone()
+        Catch ex As Exception
+            RUNER = 1
+            TransferDone()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Upload: every marked local file goes into the current remote folder, which is then listed
+    ''' again.
+    ''' </summary>
+    Private Sub MenuItem11_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
+        Dim A As Int32
+        Dim B As Int32 = 0
+        Dim T1 As String
+        Dim T3 As String
+        Dim Rt3 As String = RemoteDir()
+        ShowWaitCursor()
+        Try
+            RUNER = 0
+            For A = 0 To AryFile.Count - 1
+                T1 = AryFile(A)
+                If FillerSortby(A) = 1 And T1.Substring(0, 1) = "f" Then
+                    T1 = T1.Substring(1, T1.IndexOf("^") - 1)
+                    If Rt3 = "\" Then
+                        T3 = Rt3 & T1
+                    Else
+                        T3 = Rt3 & "\" & T1
+                    End If
+                    If Run3 = 1 Then
+                        T3 = T3.Replace("\", "/")
+                    End If
+                    If FillerDir = "\" Then
+                        UploadFile("\" & T1, T3)
+                    Else
+                        UploadFile(FillerDir & "\" & T1, T3)
+                    End If
+                    B += 1
+                End If
+            Next
+            If B = 0 Then
+                ShowWaitCursor1()
+                Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
+                MsgBox(Filler, , Smes1)
+                Exit Sub
+            End If
+            ListRemote(Rt3)
+            TransferDone()
+        Catch ex As Exception
+            RUNER = 1
+            TransferDone()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Delete: after a confirmation, every marked remote file is deleted and the folder listed
+    ''' again.
+    ''' </summary>
+    Private Sub MenuItem26_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem26.Click
+        Dim A As Int32
+        Dim T1 As String
+        Dim Rt3 As String = RemoteDir()
+        A = MsgBox(FillerSeqNoAdd("Do you want to Delete?", ThisYear), MsgBoxStyle.YesNo, Smes1)
+        If A = MsgBoxResult.No Then Exit Sub
+        ShowWaitCursor()
+        Try
+            RUNER = 0
+            For A = 0 To AryFile1.Count - 1
+                T1 = AryFile1(A)
+                If FillerSortby1(A) = 1 And T1.Substring(0, 1) = "f" Then
+                    DeleteFile(T1.Substring(1, T1.IndexOf("^") - 1))
+                End If
+            Next
+            ListRemote(Rt3)
+            ShowWaitCursor1()
+            If RUNER = 1 Then
+                Filler = FillerSeqNoAdd("Access is denied", ThisYear)
+                MsgBox(Filler, , Smes1)
+            End If
+        Catch ex As Exception
+            ShowWaitCursor1()
+            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
+            MsgBox(Filler, , Smes1)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The current remote folder: field 3 of the ".." record at AryFile1(0), or "\" at the root.
+    ''' </summary>
+    Private Function RemoteDir() As String
+        If AryFile1.Count > 0 AndAlso CStr(AryFile1(0)).Substring(0, 1) = "a" Then
+            Return FindSequence3A(Encoding.UTF8.GetBytes(CStr(AryFile1(0))), 2)(3)
+        End If
+        Return "\"
+    End Function
+
+    Private Sub ListRemote(ByVal Rt3 As String)
+        ChangDir(Rt3, "")
+        AryFile1.Sort()
+        ReDim FillerSortby1(AryFile1.Count - 1)
+        DataLong = 0
+        UpButtomA = 0
+        CountdA1 = 0
+        DataSeqNo = 0
+        Bmp2 = New System.Drawing.Bitmap(448, 128)
+        LineNOa1 = 1
+        InitDraw31()
+    End Sub
+
+    Private Sub TransferDone()
+        ShowWaitCursor1()
+        If RUNER = 1 Then
+            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
+        Else
+            Filler = FillerSeqNoAdd("Transfer successful", ThisYear)
+        End If
+        MsgBox(Filler, , Smes1)
+    End Sub
+
+#End Region
+
+End Class
