@@ -222,7 +222,6 @@ Partial Public Class DalderixClient
                         ServerSend(Client, "230 User logged in")
                     End If
                 ElseIf Cmd = "QUIT" Then
-                    ServerSend(Client, "221 Goodbye")
                     Exit Do
                 ElseIf Not LoggedIn Then
                     ServerSend(Client, "530 Not logged in")
@@ -230,15 +229,25 @@ Partial Public Class DalderixClient
                     ServerCommand(Client, Cmd, Arg)
                 End If
             Loop
+            ' The connection is free again before 221 goes out, so a client that quits can connect
+            ' again at once.
+            FreeSession(Client)
+            ServerSend(Client, "221 Goodbye")
         Catch ex As Exception
         Finally
+            FreeSession(Client)
             Client.Close()
+        End Try
+    End Sub
+
+    Private Sub FreeSession(ByVal Client As Socket)
+        If ServerSocket1 Is Client Then
             If Not ServerSocket2 Is Nothing Then
                 ServerSocket2.Close()
                 ServerSocket2 = Nothing
             End If
             ServerSocket1 = Nothing
-        End Try
+        End If
     End Sub
 
     Private Sub ServerCommand(ByVal Client As Socket, ByVal Cmd As String, ByVal Arg As String)

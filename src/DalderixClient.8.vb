@@ -139,42 +139,33 @@ Partial Public Class DalderixClient
         End If
     End Sub
 
-    Private Sub DownloadFile(ByVal sFileName As String, ByVal sLocalFile As String)
+    ''' <summary>
+    ''' Runs RETR (receiving into sLocalFile) or STOR (sending it) on a passive data connection.
+    ''' </summary>
+    Private Sub TransferFile(ByVal sCommand As String, ByVal sLocalFile As String, ByVal Sending As Boolean)
         Dim DataSocket As Socket = CreateDataSocket()
-        SendCommand("RETR " & sFileName)
+        SendCommand(sCommand)
         If m_iRetValue <> 125 And m_iRetValue <> 150 Then
             DataSocket.Close()
             RUNER = 1
             Exit Sub
         End If
-        Dim Output As New FileStream(sLocalFile, FileMode.Create)
-        Do
-            m_iBytes = DataSocket.Receive(m_aBuffer, m_aBuffer.Length, SocketFlags.None)
-            Output.Write(m_aBuffer, 0, m_iBytes)
-        Loop While m_iBytes > 0
-        Output.Close()
-        DataSocket.Close()
-        ReadReply()
-        If m_iRetValue <> 226 And m_iRetValue <> 250 Then
-            RUNER = 1
+        If Sending Then
+            Dim Input As New FileStream(sLocalFile, FileMode.Open, FileAccess.Read)
+            Do
+                m_iBytes = Input.Read(m_aBuffer, 0, m_aBuffer.Length)
+                DataSocket.Send(m_aBuffer, m_iBytes, SocketFlags.None)
+            Loop While m_iBytes > 0
+            Input.Close()
+            DataSocket.Shutdown(SocketShutdown.Both)
+        Else
+            Dim Output As New FileStream(sLocalFile, FileMode.Create)
+            Do
+                m_iBytes = DataSocket.Receive(m_aBuffer, m_aBuffer.Length, SocketFlags.None)
+                Output.Write(m_aBuffer, 0, m_iBytes)
+            Loop While m_iBytes > 0
+            Output.Close()
         End If
-    End Sub
-
-    Private Sub UploadFile(ByVal sLocalFile As String, ByVal sFileName As String)
-        Dim DataSocket As Socket = CreateDataSocket()
-        SendCommand("STOR " & sFileName)
-        If m_iRetValue <> 125 And m_iRetValue <> 150 Then
-            DataSocket.Close()
-            RUNER = 1
-            Exit Sub
-        End If
-        Dim Input As New FileStream(sLocalFile, FileMode.Open, FileAccess.Read)
-        Do
-            m_iBytes = Input.Read(m_aBuffer, 0, m_aBuffer.Length)
-            DataSocket.Send(m_aBuffer, m_iBytes, SocketFlags.None)
-        Loop While m_iBytes > 0
-        Input.Close()
-        DataSocket.Shutdown(SocketShutdown.Both)
         DataSocket.Close()
         ReadReply()
         If m_iRetValue <> 226 And m_iRetValue <> 250 Then

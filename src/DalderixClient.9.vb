@@ -80,9 +80,9 @@ Partial Public Class DalderixClient
                 If FillerSortby1(A) = 1 And T1.Substring(0, 1) = "f" Then
                     T1 = T1.Substring(1, T1.IndexOf("^") - 1)
                     If FillerDir = "\" Then
-                        DownloadFile(T1, "\" & T1)
+                        TransferFile("RETR " & T1, "\" & T1, False)
                     Else
-                        DownloadFile(T1, FillerDir & "\" & T1)
+                        TransferFile("RETR " & T1, FillerDir & "\" & T1, False)
                     End If
                     B += 1
                 End If
@@ -131,9 +131,9 @@ Partial Public Class DalderixClient
                         T3 = T3.Replace("\", "/")
                     End If
                     If FillerDir = "\" Then
-                        UploadFile("\" & T1, T3)
+                        TransferFile("STOR " & T3, "\" & T1, True)
                     Else
-                        UploadFile(FillerDir & "\" & T1, T3)
+                        TransferFile("STOR " & T3, FillerDir & "\" & T1, True)
                     End If
                     B += 1
                 End If

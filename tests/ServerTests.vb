@@ -88,6 +88,17 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub ExpiredTrialDoesNotRunTheServer()
+        Using Form = StartForm(Now.AddDays(-30).ToString("yyyyMMdd"))
+            Form.MenuItem4.PerformClick()
+            Form.TextBox101.Text = FreePort().ToString
+            Assert.Equal("expired|", Click(Form.MenuItem103))
+            Assert.False(Form.ListBox101.Visible)
+            Assert.Throws(Of SocketException)(Sub() Call New TcpClient("127.0.0.1", CInt(Form.TextBox101.Text)).Close())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HomeDirectoryAcceptTakesTheSelectedSubfolder()
         Dim Home As String = NewFolder("pick/")
         Using Form = StartForm()
