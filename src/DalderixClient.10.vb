@@ -191,7 +191,7 @@ Partial Public Class DalderixClient
         Try
             ServerSend(Client, "220 DalderixFTP server ready")
             Do
-                Line = ServerReadLine(Client)
+                Line = ReadLine(Client)
                 If Line Is Nothing Then Exit Do
                 Cmd = Line
                 Arg = ""
@@ -379,21 +379,6 @@ Partial Public Class DalderixClient
             End If
         Next
         Return "/" & String.Join("/", CType(Result.ToArray(GetType(String)), String()))
-    End Function
-
-    Private Shared Function ServerReadLine(ByVal Client As Socket) As String
-        Dim Ms As New MemoryStream
-        Dim One(0) As Byte
-        Do
-            If Client.Receive(One, 1, SocketFlags.None) <= 0 Then
-                Return Nothing
-            End If
-            If One(0) = 10 Then
-                Exit Do
-            End If
-            Ms.WriteByte(One(0))
-        Loop
-        Return Encoding.UTF8.GetString(Ms.ToArray).TrimEnd(Chr(13))
     End Function
 
     Private Shared Sub ServerSend(ByVal Client As Socket, ByVal Reply As String)

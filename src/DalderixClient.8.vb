@@ -210,26 +210,34 @@ Partial Public Class DalderixClient
     ''' m_iRetValue.
     ''' </summary>
     Private Sub ReadReply()
-        m_sMes = ReadLine()
+        m_sMes = ReadLine(m_objClientSocket) & ""
         If m_sMes.Length > 3 AndAlso m_sMes.Substring(3, 1) = "-" Then
             Dim Code As String = m_sMes.Substring(0, 3) & " "
             Do
-                m_sMes = ReadLine()
-            Loop Until m_sMes.StartsWith(Code) Or m_iBytes <= 0
+                m_sMes = ReadLine(m_objClientSocket)
+            Loop Until m_sMes Is Nothing OrElse m_sMes.StartsWith(Code)
+            m_sMes &= ""
         End If
         m_sReply = m_sMes
         m_sMessageString = m_sReply
         m_iRetValue = CInt(Val(Strings.Left(m_sMes, 3)))
     End Sub
 
-    Private Function ReadLine() As String
+    ''' <summary>
+    ''' Reads one line from a control connection, without its line end; Nothing once the other
+    ''' side has closed. The client and the server both read with it.
+    ''' </summary>
+    Private Shared Function ReadLine(ByVal Sock As Socket) As String
         Dim Ms As New MemoryStream
+        Dim One(0) As Byte
         Do
-            m_iBytes = m_objClientSocket.Receive(m_aBuffer, 1, SocketFlags.None)
-            If m_iBytes <= 0 Or m_aBuffer(0) = 10 Then
+            If Sock.Receive(One, 1, SocketFlags.None) <= 0 Then
+                Return Nothing
+            End If
+            If One(0) = 10 Then
                 Exit Do
             End If
-            Ms.WriteByte(m_aBuffer(0))
+            Ms.WriteByte(One(0))
         Loop
         Return Encoding.UTF8.GetString(Ms.ToArray).TrimEnd(Chr(13))
     End Function

@@ -69,30 +69,17 @@ Partial Public Class DalderixClient
     ''' Download: every marked remote file goes into the current local folder FillerDir.
     ''' </summary>
     Private Sub MenuItem24_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
-        Dim A As Int32
-        Dim B As Int32 = 0
-        Dim T1 As String
         ShowWaitCursor()
         Try
             RUNER = 0
-            For A = 0 To AryFile1.Count - 1
-                T1 = AryFile1(A)
-                If FillerSortby1(A) = 1 And T1.Substring(0, 1) = "f" Then
-                    T1 = T1.Substring(1, T1.IndexOf("^") - 1)
-                    If FillerDir = "\" Then
-                        TransferFile("RETR " & T1, "\" & T1, False)
-                    Else
-                        TransferFile("RETR " & T1, FillerDir & "\" & T1, False)
-                    End If
-                    B += 1
-                End If
-            Next
-            If B = 0 Then
-                ShowWaitCursor1()
-                Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
-                MsgBox(Filler, , Smes1)
+            Dim Names As ArrayList = MarkedFiles(AryFile1, FillerSortby1)
+            If Names.Count = 0 Then
+                NothingMarked()
                 Exit Sub
             End If
+            For Each T1 As String In Names
+                TransferFile("RETR " & T1, FillerDir.TrimEnd("\"c) & "\" & T1, False)
+            Next
             If FillerDir = "\" Then
                 ReadLocal()
             Else
@@ -110,40 +97,23 @@ Partial Public Class DalderixClient
     ''' again.
     ''' </summary>
     Private Sub MenuItem11_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
-        Dim A As Int32
-        Dim B As Int32 = 0
-        Dim T1 As String
         Dim T3 As String
         Dim Rt3 As String = RemoteDir()
         ShowWaitCursor()
         Try
             RUNER = 0
-            For A = 0 To AryFile.Count - 1
-                T1 = AryFile(A)
-                If FillerSortby(A) = 1 And T1.Substring(0, 1) = "f" Then
-                    T1 = T1.Substring(1, T1.IndexOf("^") - 1)
-                    If Rt3 = "\" Then
-                        T3 = Rt3 & T1
-                    Else
-                        T3 = Rt3 & "\" & T1
-                    End If
-                    If Run3 = 1 Then
-                        T3 = T3.Replace("\", "/")
-                    End If
-                    If FillerDir = "\" Then
-                        TransferFile("STOR " & T3, "\" & T1, True)
-                    Else
-                        TransferFile("STOR " & T3, FillerDir & "\" & T1, True)
-                    End If
-                    B += 1
-                End If
-            Next
-            If B = 0 Then
-                ShowWaitCursor1()
-                Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
-                MsgBox(Filler, , Smes1)
+            Dim Names As ArrayList = MarkedFiles(AryFile, FillerSortby)
+            If Names.Count = 0 Then
+                NothingMarked()
                 Exit Sub
             End If
+            For Each T1 As String In Names
+                T3 = Rt3.TrimEnd("\"c) & "\" & T1
+                If Run3 = 1 Then
+                    T3 = T3.Replace("\", "/")
+                End If
+                TransferFile("STOR " & T3, FillerDir.TrimEnd("\"c) & "\" & T1, True)
+            Next
             ListRemote(Rt3)
             TransferDone()
         Catch ex As Exception
@@ -157,19 +127,13 @@ Partial Public Class DalderixClient
     ''' again.
     ''' </summary>
     Private Sub MenuItem26_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem26.Click
-        Dim A As Int32
-        Dim T1 As String
         Dim Rt3 As String = RemoteDir()
-        A = MsgBox(FillerSeqNoAdd("Do you want to Delete?", ThisYear), MsgBoxStyle.YesNo, Smes1)
-        If A = MsgBoxResult.No Then Exit Sub
+        If MsgBox(FillerSeqNoAdd("Do you want to Delete?", ThisYear), MsgBoxStyle.YesNo, Smes1) = MsgBoxResult.No Then Exit Sub
         ShowWaitCursor()
         Try
             RUNER = 0
-            For A = 0 To AryFile1.Count - 1
-                T1 = AryFile1(A)
-                If FillerSortby1(A) = 1 And T1.Substring(0, 1) = "f" Then
-                    DeleteFile(T1.Substring(1, T1.IndexOf("^") - 1))
-                End If
+            For Each T1 As String In MarkedFiles(AryFile1, FillerSortby1)
+                DeleteFile(T1)
             Next
             ListRemote(Rt3)
             ShowWaitCursor1()
@@ -182,6 +146,26 @@ Partial Public Class DalderixClient
             Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
             MsgBox(Filler, , Smes1)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The names of the marked files ("f" records) of a list, in list order.
+    ''' </summary>
+    Private Function MarkedFiles(ByVal Records As ArrayList, ByVal Marks() As Byte) As ArrayList
+        Dim Names As New ArrayList
+        For A As Int32 = 0 To Records.Count - 1
+            Dim T1 As String = Records(A)
+            If Marks(A) = 1 And T1.Substring(0, 1) = "f" Then
+                Names.Add(T1.Substring(1, T1.IndexOf("^") - 1))
+            End If
+        Next
+        Return Names
+    End Function
+
+    Private Sub NothingMarked()
+        ShowWaitCursor1()
+        Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
+        MsgBox(Filler, , Smes1)
     End Sub
 
     ''' <summary>

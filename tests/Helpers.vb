@@ -95,6 +95,15 @@ Public Module Helpers
         form.TextBox4.Text = password
     End Sub
 
+    ''' <summary>
+    ''' A started form connected to the server through Menu > Connect.
+    ''' </summary>
+    Public Function Connected(ByVal server As FtpServer) As DalderixClient
+        Connected = StartForm()
+        LoginBoxes(Connected, server.Port, "user", "pass")
+        Click(Connected.MenuItem18)
+    End Function
+
 End Module
 
 ''' <summary>

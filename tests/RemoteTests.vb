@@ -59,9 +59,7 @@ Public Class RemoteTests
 
     <Fact>
     Public Sub RefusedRemoveDirectorySetsRuner()
-        Using Server As New FtpServer(NewFolder("empty/"), writable:=False), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("empty/"), writable:=False), Form = Connected(Server)
             Tap(Form.PictureBox2, 0)
             Assert.Equal(1, Module1.AryFile1.Count)
             Assert.Contains("Access is denied|", Click(Form.MenuItem33))

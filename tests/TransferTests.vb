@@ -44,9 +44,7 @@ Public Class TransferTests
 
     <Fact>
     Public Sub TapsOnFolderRowsBrowseBothLists()
-        Using Server As New FtpServer(NewFolder("sub/", "sub/inner.txt")), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("sub/", "sub/inner.txt")), Form = Connected(Server)
             Tap(Form.PictureBox2, 0)
             Assert.Equal(1, RowOf(Module1.AryFile1, "finner.txt"))
             Tap(Form.PictureBox2, 0)
@@ -62,9 +60,7 @@ Public Class TransferTests
 
     <Fact>
     Public Sub DownloadFetchesTheMarkedFilesIntoTheLocalFolder()
-        Using Server As New FtpServer(NewFolder("one.txt", "two.txt", "three.txt")), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("one.txt", "two.txt", "three.txt")), Form = Connected(Server)
             Dim Local As String = NewFolder()
             Form.OPenDir(Local)
             Tap(Form.PictureBox2, 0)
@@ -79,18 +75,14 @@ Public Class TransferTests
 
     <Fact>
     Public Sub DownloadWithNothingMarkedSaysSo()
-        Using Server As New FtpServer(NewFolder("one.txt")), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("one.txt")), Form = Connected(Server)
             Assert.Equal("File not found(Unseleted)|", Click(Form.MenuItem24))
         End Using
     End Sub
 
     <Fact>
     Public Sub UploadSendsTheMarkedLocalFileIntoTheRemoteFolder()
-        Using Server As New FtpServer(NewFolder("sub/")), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("sub/")), Form = Connected(Server)
             Tap(Form.PictureBox2, 0)
             Dim Local As String = NewFolder("up.txt")
             Form.OPenDir(Local)
@@ -103,18 +95,14 @@ Public Class TransferTests
 
     <Fact>
     Public Sub DeleteRemovesTheMarkedFilesAndAReadOnlyServerRefuses()
-        Using Server As New FtpServer(NewFolder("one.txt", "two.txt", "keep.txt")), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("one.txt", "two.txt", "keep.txt")), Form = Connected(Server)
             Tap(Form.PictureBox2, 1)
             Tap(Form.PictureBox2, 2)
             Assert.Equal("Do you want to Delete?|", Click(Form.MenuItem26))
             Assert.Equal(New String() {"keep.txt"}, Directory.GetFiles(Server.Root).Select(Function(f) Path.GetFileName(f)).ToArray())
             Assert.Equal(1, Module1.AryFile1.Count)
         End Using
-        Using Server As New FtpServer(NewFolder("one.txt"), writable:=False), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Click(Form.MenuItem18)
+        Using Server As New FtpServer(NewFolder("one.txt"), writable:=False), Form = Connected(Server)
             Tap(Form.PictureBox2, 0)
             Assert.Equal("Do you want to Delete?|Access is denied|", Click(Form.MenuItem26))
             Assert.True(File.Exists(Path.Combine(Server.Root, "one.txt")))
