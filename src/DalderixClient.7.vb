@@ -677,7 +677,7 @@ EachOutLoop1010:
 
         B = Rt3.LastIndexOf("\")
         If B = 0 Then
-            T10 = Rt3
+            T10 = "\"
         Else
             T10 = Rt3.Substring(0, B)
         End If

@@ -68,4 +68,16 @@ Public Class RemoteTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RemoveDirectoryUnderTheRootListsTheRootAgain()
+        Using Server As New FtpServer(NewFolder("made/", "a.txt")), Form = Connected(Server)
+            Tap(Form.PictureBox2, 0)
+            Assert.Equal(1, Module1.AryFile1.Count)
+            Assert.Equal("Do you want to Delete?|Transfer successful|", Click(Form.MenuItem33))
+            Assert.False(Directory.Exists(Path.Combine(Server.Root, "made")))
+            Assert.Equal(-1, RowOf(Module1.AryFile1, "a.."))
+            Assert.NotEqual(-1, RowOf(Module1.AryFile1, "fa.txt"))
+        End Using
+    End Sub
+
 End Class
