@@ -673,6 +673,7 @@ Loop3:
         ' When Login is False nothing is read, and the method still reaches LoC1 and returns
         ' 0.
         If Login() = True Then
+            Try
             Dim dirlist() As String = GetDirFileList("*.*")
 
             Dim FileD As String
@@ -692,8 +693,9 @@ Loop3:
                     N3 = 1
                     ' The first eight runs of spaces end the fixed columns of a Unix-style
                     ' listing line; whatever follows the eighth run is the name, so names with
-                    ' inner spaces stay whole.
-                    For L9 = 0 To Strt1.Length
+                    ' inner spaces stay whole. A line with fewer runs, such as "total 12", is
+                    ' no entry and is skipped.
+                    For L9 = 0 To Strt1.Length - 1
                         FillerS4 = Strt1.Substring(L9, 1)
                         If FillerS4 = " " And N3 = 1 Then
                             N2 = N2 + 1
@@ -705,6 +707,7 @@ Loop3:
                             Exit For
                         End If
                     Next
+                    If N2 < 8 Then Continue For
 
                     ' The name is split off before spaces are collapsed and turned into '^',
                     ' so a name's own spaces survive.
@@ -764,7 +767,6 @@ Loop3:
                 End If
 
             Next
-            Try
                 GoTo LoC1
             Catch ex As Exception
                 Call ShowWaitCursor1()

@@ -62,8 +62,8 @@ Partial Public Class DalderixClient
                 D = 1
                 ' Counts runs of spaces rather than single spaces. Stopping at the eighth run
                 ' leaves C on the space before the name, so a name that itself contains spaces
-                ' stays whole in Rt1.
-                For C = 0 To T1.Length
+                ' stays whole in Rt1. A line with fewer runs, such as "total 12", is skipped.
+                For C = 0 To T1.Length - 1
                     Rt1 = T1.Substring(C, 1)
                     If Rt1 = " " And D = 1 Then
                         B += 1
@@ -77,6 +77,7 @@ Partial Public Class DalderixClient
                         Exit For
                     End If
                 Next
+                If B < 8 Then Continue For
                 Rt1 = Trim(T1.Substring(C + 1))
                 T1 = Trim(T1.Substring(0, C))
                 ' Collapses repeated spaces so each column becomes one field. A single Replace

@@ -32,6 +32,14 @@ Public Module Helpers
     ''' appears.
     ''' </summary>
     Public Function Click(ByVal item As MenuItem) As String
+        Return Showing(AddressOf item.PerformClick)
+    End Function
+
+    ''' <summary>
+    ''' Runs an action and returns the texts of the message boxes it shows, each closed as it
+    ''' appears.
+    ''' </summary>
+    Public Function Showing(ByVal action As Action) As String
         Dim Shown As String = ""
         Dim Watch As New Timer With {.Interval = 100}
         AddHandler Watch.Tick, Sub()
@@ -44,9 +52,11 @@ Public Module Helpers
                                    Next
                                End Sub
         Watch.Start()
-        item.PerformClick()
-        Watch.Stop()
-        Watch.Dispose()
+        Try
+            action()
+        Finally
+            Watch.Dispose()
+        End Try
         Return Shown
     End Function
 
@@ -116,10 +126,15 @@ Public Class FtpServer
     Public ReadOnly Root As String
     Private ReadOnly Server As Process
 
-    Public Sub New(ByVal root As String, Optional ByVal writable As Boolean = True)
+    Public Sub New(ByVal root As String, Optional ByVal writable As Boolean = True, Optional ByVal totalLine As Boolean = False)
         Me.Root = root
         Dim Args As String = "-m pyftpdlib -i 127.0.0.1 -p " & Port & " -d " & root & " -u user -P pass"
         If writable Then Args &= " -w"
+        If totalLine Then
+            ' Every listing starts with a "total" line, as ls -l writes it.
+            Args = Args.Replace("-m pyftpdlib", "-c ""import pyftpdlib.filesystems as f, pyftpdlib.__main__ as m; o = f.AbstractedFS.format_list; " &
+                "f.AbstractedFS.format_list = lambda *a: iter([b'total 1\r\n', *o(*a)]); m.main()""")
+        End If
         Server = Process.Start(New ProcessStartInfo("/usr/bin/python3", Args) With {.UseShellExecute = False, .RedirectStandardError = True})
         AddHandler Server.ErrorDataReceived, Sub(s, e)
                                              End Sub

@@ -20,6 +20,28 @@ Public Class RemoteTests
     End Sub
 
     <Fact>
+    Public Sub ListingsThatStartWithATotalLineAreRead()
+        Using Server As New FtpServer(NewFolder("a.txt", "sub/", "sub/inner.txt"), totalLine:=True), Form = StartForm()
+            LoginBoxes(Form, Server.Port, "user", "pass")
+            Assert.Equal("", Click(Form.MenuItem18))
+            Assert.Equal(2, Module1.AryFile1.Count)
+            Assert.Equal("", Showing(Sub() Tap(Form.PictureBox2, 0)))
+            Assert.Equal(2, Module1.AryFile1.Count)
+            Assert.Equal(1, RowOf(Module1.AryFile1, "finner.txt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConnectShowsTheServersReplyWhenTheListIsRefused()
+        Dim Root As String = NewFolder()
+        Using Server As New FtpServer(Root), Form = StartForm()
+            Directory.Delete(Root)
+            LoginBoxes(Form, Server.Port, "user", "pass")
+            Assert.Equal("550 No such file or directory.|Message from FTP Server was:550 No such file or directory.|Network connect fail|", Click(Form.MenuItem18))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ChangDirListsAFoldersFilesAndSubfoldersAsRecords()
         Using Server As New FtpServer(NewFolder("sub/", "sub/inner.txt", "sub/deeper/")), Form = StartForm()
             LoginBoxes(Form, Server.Port, "user", "pass")
