@@ -486,6 +486,8 @@ EachOutLoop1010:
         T10 = System.Text.Encoding.UTF8.GetBytes(T1)
 
         ItemList = FindSequence3A(T10, 2)
+        ' An empty list has no highlighted entry to rename.
+        If ItemList.Count = 0 Then Exit Sub
         Rt6 = ItemList(0)
 
         T1 = Rt6.Substring(0, 1)
@@ -551,8 +553,8 @@ EachOutLoop1010:
         Dim Rt5 As String
 
         ' The current directory is field 3 of the ".." record at AryFile1(0). At the root
-        ' there is no such record, so "\" is used.
-        Rt5 = AryFile1(0)
+        ' there is no such record, and an empty root has no record at all, so "\" is used.
+        If AryFile1.Count > 0 Then Rt5 = AryFile1(0) Else Rt5 = "\"
         T10 = Rt5.Substring(0, 1)
         ItemList = New System.Collections.ArrayList
         A = System.Text.Encoding.UTF8.GetBytes(Rt5).Length
@@ -657,7 +659,7 @@ EachOutLoop1010:
         A8 = FillerSeqNoAdd("Do you want to Delete?", ThisYear)
         A = MsgBox(A8, MsgBoxStyle.YesNo, Smes1)
         If A = MsgBoxResult.No Then Exit Sub
-        Rt5 = AryFile1(0)
+        If AryFile1.Count > 0 Then Rt5 = AryFile1(0) Else Rt5 = "\"
         T1 = Rt5.Substring(0, 1)
         ItemList = New System.Collections.ArrayList
         A = System.Text.Encoding.UTF8.GetBytes(Rt5).Length

@@ -80,6 +80,21 @@ Public Class RemoteTests
     End Sub
 
     <Fact>
+    Public Sub FolderCommandsOnAnEmptyRootKeepTheProgramRunning()
+        Using Server As New FtpServer(NewFolder()), Form = Connected(Server)
+            Assert.Empty(Module1.AryFile1)
+            Form.MenuItem29.PerformClick()
+            Assert.False(Form.Panel4.Visible)
+            Assert.Equal("Do you want to Delete?|", Click(Form.MenuItem33))
+            Form.MenuItem32.PerformClick()
+            Form.TextBox9.Text = "made"
+            Assert.Equal("", Click(Form.MenuItem36))
+            Assert.True(Directory.Exists(Path.Combine(Server.Root, "made")))
+            Assert.Equal(0, RowOf(Module1.AryFile1, "dmade"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RefusedRemoveDirectorySetsRuner()
         Using Server As New FtpServer(NewFolder("empty/"), writable:=False), Form = Connected(Server)
             Tap(Form.PictureBox2, 0)
