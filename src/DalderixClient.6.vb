@@ -43,15 +43,19 @@ Partial Public Class DalderixClient
             Dim RsRead As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
             FileLenght = CInt(RsRead.BaseStream.Length)
             RsRead.Close()
-            ' Files shorter than 5 bytes are deleted before the read below.
+            ' Files shorter than 5 bytes are deleted before the read below, and a missing file
+            ' shows as an empty list.
             If FileLenght < 5 Then
-                File.Delete(Strt1)
+                File.Delete(Strt1.Replace("\", "/"))
             End If
         End If
 
-        Dim Rs As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
-        Strt3 = Rs.ReadLine.ToString()
-        Rs.Close()
+        Strt3 = ","
+        If File.Exists(Strt1.Replace("\", "/")) Then
+            Dim Rs As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
+            Strt3 = Rs.ReadLine.ToString()
+            Rs.Close()
+        End If
         ' Drops the leading comma; the loop below then adds one item per value and skips empty
         ' pieces. ",a,b," gives "a" and "b".
         Strt3 = Strt3.Substring(1)

@@ -34,6 +34,11 @@ Public Class StartupTests
             Form.MenuItem28.PerformClick()
             Assert.Equal("second.test", Form.TextBox1.Text)
             Assert.False(Form.ListView1.Visible)
+            ' An empty list file is dropped, and the list shows empty.
+            File.WriteAllText("Temp/ClientUserIDData.txt", "")
+            Form.Button2.PerformClick()
+            Assert.True(Form.ListView1.Visible)
+            Assert.Equal("UserID0", Form.ListView1.Columns(0).Text)
         End Using
     End Sub
 
