@@ -293,10 +293,10 @@ Public Class DataDraw1
 
                             ' The size is rounded up to whole KB. 1500 bytes gives 1 with a
                             ' remainder of 476, so it shows as 2KB. A size field that is not
-                            ' numeric makes CInt throw here.
-                            size1 = Fix(CInt(vartemp1) / 1024)
+                            ' numeric makes CLng throw here.
+                            size1 = Fix(CLng(vartemp1) / 1024)
 
-                            begin1 = CInt(vartemp1) Mod 1024
+                            begin1 = CLng(vartemp1) Mod 1024
                             If begin1 > 0 Then size1 += 1
 
                             vartemp2 = Format(size1, "###,###,###,###")

@@ -307,9 +307,9 @@ Public Class DataDraw2
 
                             ' Sizes are rounded up to whole kilobytes: 1500 bytes is 1 KB with 476
                             ' bytes left over, so it shows as 2KB. Field 3 must be an integer, or
-                            ' CInt throws out of the constructor.
-                            i = Fix(CInt(v1) / 1024)
-                            tete = CInt(v1) Mod 1024
+                            ' CLng throws out of the constructor.
+                            i = Fix(CLng(v1) / 1024)
+                            tete = CLng(v1) Mod 1024
                             If tete > 0 Then
                                 i = i + 1
                             End If

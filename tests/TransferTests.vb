@@ -59,6 +59,19 @@ Public Class TransferTests
     End Sub
 
     <Fact>
+    Public Sub FilesOfTwoGigabytesOrMoreAreListed()
+        Dim Big As String = NewFolder()
+        Using Stream As New FileStream(Path.Combine(Big, "big.iso"), FileMode.Create)
+            Stream.SetLength(3L * 1024 * 1024 * 1024)
+        End Using
+        Using Server As New FtpServer(Big), Form = Connected(Server)
+            Assert.Equal(0, RowOf(Module1.AryFile1, "fbig.iso"))
+            Form.OPenDir(Big)
+            Assert.Equal(1, RowOf(Module1.AryFile, "fbig.iso"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DownloadFetchesTheMarkedFilesIntoTheLocalFolder()
         Using Server As New FtpServer(NewFolder("one.txt", "two.txt", "three.txt")), Form = Connected(Server)
             Dim Local As String = NewFolder()
