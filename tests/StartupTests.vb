@@ -50,6 +50,13 @@ Public Class StartupTests
             Assert.Equal("Connexion", Form.MenuItem18.Text)
             Assert.Equal("Adresse IP", Form.Label1.Text)
             Assert.True(Form.MenuItem56.Checked)
+            ' Spanish (MenuItem59) and Portuguese (MenuItem60) under the Asian languages
+            Form.MenuItem61.PerformClick()
+            Assert.Equal("スペイン語", Form.MenuItem59.Text)
+            Form.MenuItem62.PerformClick()
+            Assert.Equal("西班牙文", Form.MenuItem59.Text)
+            Form.MenuItem63.PerformClick()
+            Assert.Equal("葡萄牙语", Form.MenuItem60.Text)
             Form.MenuItem55.PerformClick()
             Assert.Equal("Done", Form.MenuItem1.Text)
         End Using
