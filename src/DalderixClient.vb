@@ -19,7 +19,7 @@ Partial Public Class DalderixClient
     ''' times should be taken as differences rather than compared as absolute values.
     ''' </summary>
     <DllImport("winmm.dll", CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)> _
-    Public Shared Function timeGetTime() As Long
+    Public Shared Function timeGetTime() As Integer
         ' The function is carried out by DLL
     End Function
 

@@ -39,7 +39,7 @@ Public NotInheritable Class MarshalPda
         Public Shared Function LocalFree(ByVal hMem As IntPtr) As IntPtr
         End Function
         <DllImport("coredll.dll", SetLastError:=True)>
-        Public Shared Function LocalReAlloc(ByVal hMem As IntPtr, ByVal uBytes As Long, ByVal fuFlags As Long) As IntPtr
+        Public Shared Function LocalReAlloc(ByVal hMem As IntPtr, ByVal uBytes As Integer, ByVal fuFlags As Integer) As IntPtr
         End Function
     End Class
 #End Region

@@ -35,7 +35,7 @@ Public Class Memory
     ''' Allocates 1 KB, fills it with &amp;HF0, reads every byte back and frees it, setting showLine
     ''' at each stage.
     ''' </summary>
-    Public Shared Sub TestProc(ByVal showLine As String)
+    Public Shared Sub TestProc(ByRef showLine As String)
         Dim myPointer As System.IntPtr = IntPtr.Zero
         Dim x As Integer
 

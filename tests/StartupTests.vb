@@ -85,4 +85,11 @@ Public Class StartupTests
         MarshalPda.FreeHLocal(Block)
     End Sub
 
+    <Fact>
+    Public Sub MemorySelfTestReportsItsLastStage()
+        Dim Line As String = ""
+        Memory.TestProc(Line)
+        Assert.Equal("Freed successfully", Line)
+    End Sub
+
 End Class
