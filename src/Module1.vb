@@ -400,8 +400,8 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' Returns the index of the last byte in list equal to value(0), or -1 if there is none. Only
-    ''' the first byte of value is compared, and an empty value throws IndexOutOfRangeException.
+    ''' Returns the index of the last place in list where the whole of value stands, or -1 if
+    ''' there is none.
     ''' </summary>
     Public Function FindSequence(ByVal list() As Byte, ByVal value() As Byte) As Integer
         Dim Length As Integer = value.Length
@@ -410,8 +410,11 @@ Module Module1
         Dim Loc As Integer
         Counter = 0
 
-        For Loc = list.Length - 1 To 0 Step -1
-            If list(Loc) = value(0) Then
+        For Loc = list.Length - Length To 0 Step -1
+            For Counter = 0 To Length - 1
+                If list(Loc + Counter) <> value(Counter) Then Exit For
+            Next
+            If Counter = Length Then
                 Return Loc
             End If
         Next

@@ -92,4 +92,10 @@ Public Class StartupTests
         Assert.Equal("Freed successfully", Line)
     End Sub
 
+    <Fact>
+    Public Sub ReadSeqNoMatchesTheWholeKey()
+        File.WriteAllText("SeqNo.txt", "#ID00041" & vbCrLf & "#NO00007" & vbCrLf)
+        Assert.Equal("42", Module1.FillerReadSeqNo("SeqNo.txt", "#ID", 3, 5))
+    End Sub
+
 End Class
