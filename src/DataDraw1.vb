@@ -299,7 +299,7 @@ Public Class DataDraw1
                             begin1 = CLng(vartemp1) Mod 1024
                             If begin1 > 0 Then size1 += 1
 
-                            vartemp2 = Format(size1, "###,###,###,###")
+                            vartemp2 = Format(size1, "###,###,###,##0")
 
                             vartemp1 = vartemp2 & "KB"
                             imgSize = graph1.MeasureString(vartemp1, HZgpFont)

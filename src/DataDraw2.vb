@@ -313,7 +313,7 @@ Public Class DataDraw2
                             If tete > 0 Then
                                 i = i + 1
                             End If
-                            v2 = Format(i, "###,###,###,###")
+                            v2 = Format(i, "###,###,###,##0")
                             v1 = v2 & "KB"
                             sizeFont = gfsf.MeasureString(v1, textFont12)
                             TextBrush1 = New SolidBrush(Color.DarkRed)
