@@ -120,6 +120,7 @@ Partial Public Class DalderixClient
                     Catch ex As Exception
                         file.WriteLine("(E)")
                     End Try
+                    regKey.Close()
                 End If
 
                 file.Close()

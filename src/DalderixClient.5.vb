@@ -246,6 +246,7 @@ Partial Public Class DalderixClient
         p.Y = CInt((264 - PictureBox4.Height) / 2)
         PictureBox4.Location = p
         ScaleImage.Dispose()
+        iBitmap.Dispose()
         Return Scalebitmap
     End Function
     Private Sub MenuItem15_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem15.Click

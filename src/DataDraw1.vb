@@ -247,6 +247,7 @@ Public Class DataDraw1
                         mybmp1 = New Bitmap(str2.Replace("\", "/"))
 
                         graph1.DrawImage(mybmp1, 1 + 0, (iEntry * slotno) + 20 + 1)
+                        mybmp1.Dispose()
                     Else
                         str2 = AryFile(0)
 
@@ -270,7 +271,7 @@ Public Class DataDraw1
                         mybmp1 = New Bitmap(str2.Replace("\", "/"))
 
                         graph1.DrawImage(mybmp1, 1 + 0, (iEntry * slotno) + 20 + 1)
-
+                        mybmp1.Dispose()
 
                     End If
 
@@ -350,11 +351,14 @@ Public Class DataDraw1
 
                                     mybmp1 = New Bitmap((OpenDataDirData & "\morethan10016.jpg").Replace("\", "/"))
                                     graph1.DrawImage(mybmp1, 16 * 13, (iEntry * slotno) + 20 + 1)
+                                    mybmp1.Dispose()
                                 End If
 
                                 Fs1.Close()
+                                If Not img1 Is Nothing Then img1.Dispose()
                                 img1 = Nothing
                             Catch ex As Exception
+                                If Not Fs1 Is Nothing Then Fs1.Close()
                             End Try
                         End If
                     End If

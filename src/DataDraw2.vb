@@ -240,10 +240,11 @@ Public Class DataDraw2
 
                             ReadFileS = Module1.OpenDataDirData & "\textbmp.jpg"
                         End If
-                        ' Icons are loaded from the Data folder for every row, and a missing file
-                        ' makes the Bitmap constructor throw.
+                        ' Icons are loaded from the Data folder for every row and released once
+                        ' drawn, and a missing file makes the Bitmap constructor throw.
                         Bmp2 = New Bitmap(ReadFileS.Replace("\", "/"))
                         gfsf.DrawImage(Bmp2, 1, (RowNO1 * looper) + 21)
+                        Bmp2.Dispose()
                         Try
                         Catch ex As Exception
 
@@ -274,6 +275,7 @@ Public Class DataDraw2
 
                         Bmp2 = New Bitmap(ReadFileS.Replace("\", "/"))
                         gfsf.DrawImage(Bmp2, 1, (RowNO1 * looper) + 21)
+                        Bmp2.Dispose()
                         Try
 
                         Catch ex As Exception

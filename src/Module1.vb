@@ -180,6 +180,7 @@ Module Module1
 
             Read1 = New IO.StreamReader(FromFileS1, System.Text.Encoding.UTF8)
             ir = Read1.BaseStream.Length
+            Read1.Close()
 
             Read1 = New IO.StreamReader(FromFileS1, System.Text.Encoding.UTF8)
 
@@ -228,6 +229,7 @@ Module Module1
                         If irb + Key1No < ir Then
                             zr1 = irb + Key1No - 1
 
+                            Read1.Close()
                             Read1 = New IO.StreamReader(FromFileS1, System.Text.Encoding.UTF8)
 
                             ' This walks back to the line feed before the key to find where its
@@ -244,6 +246,7 @@ Module Module1
 
                             ' A fresh reader is needed because a StreamReader buffers ahead, and
                             ' moving its BaseStream would not discard text it has already read.
+                            Read1.Close()
                             Read1 = New IO.StreamReader(FromFileS1, System.Text.Encoding.UTF8)
                             Read1.BaseStream.Position = zr + 1
                             zValue = Read1.ReadLine.ToString
