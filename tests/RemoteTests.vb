@@ -21,9 +21,7 @@ Public Class RemoteTests
 
     <Fact>
     Public Sub ListingsThatStartWithATotalLineAreRead()
-        Using Server As New FtpServer(NewFolder("a.txt", "sub/", "sub/inner.txt"), totalLine:=True), Form = StartForm()
-            LoginBoxes(Form, Server.Port, "user", "pass")
-            Assert.Equal("", Click(Form.MenuItem18))
+        Using Server As New FtpServer(NewFolder("a.txt", "sub/", "sub/inner.txt"), totalLine:=True), Form = Connected(Server)
             Assert.Equal(2, Module1.AryFile1.Count)
             Assert.Equal("", Showing(Sub() Tap(Form.PictureBox2, 0)))
             Assert.Equal(2, Module1.AryFile1.Count)

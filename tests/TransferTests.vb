@@ -69,6 +69,7 @@ Public Class TransferTests
             Form.OPenDir(Big)
             Assert.Equal(1, RowOf(Module1.AryFile, "fbig.iso"))
         End Using
+        Directory.Delete(Big, True)
     End Sub
 
     <Fact>
