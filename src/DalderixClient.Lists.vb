@@ -65,7 +65,7 @@ Partial Public Class DalderixClient
         TFF = New Font("Arial", 12, FontStyle.Regular)
         ListView1.Font = TFF
         ListView1.FullRowSelect = True
-        ListView1.Columns.Add(New ColHeader(FillerSeqNoAdd(Strt2, ThisYear), 238, HorizontalAlignment.Left, True))
+        ListView1.Columns.Add(New ColHeader(Translate(Strt2, LanguageCode), 238, HorizontalAlignment.Left, True))
 
         Dim DirTimeSeperater As String
         DirTimeSeperater = ","
@@ -92,10 +92,10 @@ Partial Public Class DalderixClient
         Loop While Current >= 0
 Loop3:
 
-        Me.MenuItem10.Text = FillerSeqNoAdd("Done", ThisYear)
-        Me.MenuItem28.Text = FillerSeqNoAdd("Return", ThisYear)
+        Me.MenuItem10.Text = Translate("Done", LanguageCode)
+        Me.MenuItem28.Text = Translate("Return", LanguageCode)
 
-        Strt3 = FillerSeqNoAdd(Strt2, ThisYear)
+        Strt3 = Translate(Strt2, LanguageCode)
         Me.Menu = MainMenu2
         ' The header shows the label followed by the item count.
         ListView1.Columns.Item(0).Text = Strt3 & ListView1.Items.Count

@@ -6,10 +6,10 @@ Imports OpenNETCF.Win32
 Partial Public Class DalderixClient
     Inherits System.Windows.Forms.Form
 
-    Public Function CheckS(ByVal ThisYear1 As String)
-        CheckF()
+    Public Function SetLanguage(ByVal NewLanguage As String)
+        UncheckLanguages()
 
-        Select Case ThisYear1
+        Select Case NewLanguage
             Case "(E)"
                 MenuItem55.Checked = True
             Case "(F)"
@@ -30,22 +30,22 @@ Partial Public Class DalderixClient
                 MenuItem63.Checked = True
         End Select
 
-        MenuItem1.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem2.Text = FillerSeqNoAdd("Menu", ThisYear)
-        MenuItem18.Text = FillerSeqNoAdd("Connect", ThisYear)
-        MenuItem15.Text = FillerSeqNoAdd("About", ThisYear)
-        MenuItem53.Text = FillerSeqNoAdd("Language", ThisYear)
-        MenuItem21.Text = FillerSeqNoAdd("Register", ThisYear)
-        MenuItem4.Text = FillerSeqNoAdd("Run Server", ThisYear)
+        MenuItem1.Text = Translate("Done", LanguageCode)
+        MenuItem2.Text = Translate("Menu", LanguageCode)
+        MenuItem18.Text = Translate("Connect", LanguageCode)
+        MenuItem15.Text = Translate("About", LanguageCode)
+        MenuItem53.Text = Translate("Language", LanguageCode)
+        MenuItem21.Text = Translate("Register", LanguageCode)
+        MenuItem4.Text = Translate("Run Server", LanguageCode)
 
-        Label1.Text = FillerSeqNoAdd("Ip Address", ThisYear)
-        Label2.Text = FillerSeqNoAdd("Port", ThisYear)
-        Label3.Text = FillerSeqNoAdd("User ID", ThisYear)
-        Label4.Text = FillerSeqNoAdd("Pass Word", ThisYear)
+        Label1.Text = Translate("Ip Address", LanguageCode)
+        Label2.Text = Translate("Port", LanguageCode)
+        Label3.Text = Translate("User ID", LanguageCode)
+        Label4.Text = Translate("Pass Word", LanguageCode)
 
-        Smes1 = FillerSeqNoAdd("Information", ThisYear)
+        MsgTitle = Translate("Information", LanguageCode)
 
-        Select Case ThisYear1
+        Select Case NewLanguage
             Case "(E)"
                 MenuItem55.Text = "English"
                 MenuItem56.Text = "French"
@@ -180,8 +180,8 @@ Partial Public Class DalderixClient
             End If
             If Dot1 = 0 Then
                 Call ShowWaitCursor1()
-                Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
-                MsgBox(Filler, , Smes1)
+                Filler = Translate("File not found", LanguageCode) & "(" & Translate("Unseleted", LanguageCode) & ")"
+                MsgBox(Filler, , MsgTitle)
                 Exit Sub
             End If
             wostr = Temp4
@@ -204,14 +204,14 @@ Partial Public Class DalderixClient
             p.Y = 0
             Panel5.Location = p
             Panel5.Visible = True
-            MenuItem16.Text = FillerSeqNoAdd("Done", ThisYear)
+            MenuItem16.Text = Translate("Done", LanguageCode)
             Panel2.Visible = False
             Tab3 = 8
             Menu = MainMenu5
         Catch ex As Exception
             Call ShowWaitCursor1()
-            Filler = FillerSeqNoAdd("Cannot open file", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Cannot open file", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
         End Try
     End Sub
     Public Function MakeBitmap2(ByVal width As Integer, ByVal height As Integer, ByVal s1 As String) As Bitmap
@@ -255,7 +255,7 @@ Partial Public Class DalderixClient
         p.Y = 0
         PanelP2.Location = p
         PanelP2.Visible = True
-        MenuItem16.Text = FillerSeqNoAdd("Done", ThisYear)
+        MenuItem16.Text = Translate("Done", LanguageCode)
         Panel1.Visible = False
         Tab3 = 15
         Menu = MainMenu5
@@ -284,7 +284,7 @@ Partial Public Class DalderixClient
         Label19.Text = "File: DalderixFTPTranslate.txt"
         Panel3.Location = p
         Panel3.Visible = True
-        MenuItem16.Text = FillerSeqNoAdd("Done", ThisYear)
+        MenuItem16.Text = Translate("Done", LanguageCode)
         Tab3 = 17
         Menu = MainMenu5
         Label11.Focus()
@@ -301,15 +301,15 @@ Partial Public Class DalderixClient
         FillerSt = objOut.ReadLine.ToString
         objOut.Close()
         Label7.Text = FillerSt
-        Label6.Text = FillerSeqNoAdd("Pocket Pc ID", ThisYear)
+        Label6.Text = Translate("Pocket Pc ID", LanguageCode)
 
         Dim p As New Point
         p.X = 0
         p.Y = 0
         PanelP1.Location = p
         PanelP1.Visible = True
-        MenuItem7.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem9.Text = FillerSeqNoAdd("Submit", ThisYear)
+        MenuItem7.Text = Translate("Done", LanguageCode)
+        MenuItem9.Text = Translate("Submit", LanguageCode)
         Panel1.Visible = False
         Menu = MainMenu3
         TextBox15.Focus()
@@ -332,14 +332,14 @@ Partial Public Class DalderixClient
         For Mi = 0 To IP.Length - 1
             AscCode = Asc(IP.Substring(Mi, 1))
             If AscCode < 48 Or AscCode > 57 Then
-                IP = FillerSeqNoAdd("Only numeric character", ThisYear)
-                MsgBox(IP, , Smes1)
+                IP = Translate("Only numeric character", LanguageCode)
+                MsgBox(IP, , MsgTitle)
                 Exit Sub
             End If
         Next Mi
         If IP.Length <> 10 Then
-            IP = FillerSeqNoAdd("Only 10 numerics", ThisYear)
-            MsgBox(IP, , Smes1)
+            IP = Translate("Only 10 numerics", LanguageCode)
+            MsgBox(IP, , MsgTitle)
             Exit Sub
         End If
         Dim Keyin4 As String
@@ -351,8 +351,8 @@ Partial Public Class DalderixClient
         Temp3 = TextBox15.Text
 
         If Temp3 = OverSeqno Then
-            IP = FillerSeqNoAdd("the registration key was used", ThisYear)
-            MsgBox(IP, , Smes1)
+            IP = Translate("the registration key was used", LanguageCode)
+            MsgBox(IP, , MsgTitle)
             Exit Sub
         End If
         Dim C1 As Long = 0
@@ -448,8 +448,8 @@ Partial Public Class DalderixClient
         End If
 
         If NoReg = 1 Then
-            IP = FillerSeqNoAdd("Register incorrect", ThisYear)
-            MsgBox(IP, , Smes1)
+            IP = Translate("Register incorrect", LanguageCode)
+            MsgBox(IP, , MsgTitle)
             Exit Sub
         End If
         Dim RegSeqno As String
@@ -485,18 +485,18 @@ Partial Public Class DalderixClient
             key.SetValue("date", Mdate)
             key.Close()
             NoReg = 0
-            IP = FillerSeqNoAdd("Register successful", ThisYear)
-            MsgBox(IP, , Smes1)
+            IP = Translate("Register successful", LanguageCode)
+            MsgBox(IP, , MsgTitle)
             Application.Exit()
         Catch ex As Exception
             TextBox15.Text = ""
-            IP = FillerSeqNoAdd("Register incorrect", ThisYear)
-            MsgBox(IP, , Smes1)
+            IP = Translate("Register incorrect", LanguageCode)
+            MsgBox(IP, , MsgTitle)
         End Try
     End Sub
     Private Sub MenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
         Dim ObjIn As New IO.StreamWriter(OpenDataDirTemp & "\DalderixFTPClentSetLang.txt", False, Encoding.UTF8)
-        ObjIn.WriteLine(ThisYear)
+        ObjIn.WriteLine(LanguageCode)
         ObjIn.Close()
         ObjIn = New IO.StreamWriter(OpenDataDirTemp & "\DalderixFTPClentScreenset.txt", False, Encoding.UTF8)
         Dim StrS As String = TextBox1.Text & "^"

@@ -427,8 +427,8 @@ EachOutLoop1010:
 
         Catch ex As Exception
             ShowWaitCursor1()
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Network connect fail", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
         End Try
 
     End Sub
@@ -506,9 +506,9 @@ EachOutLoop1010:
         Panel2.Visible = False
         Panel4.Location = Bpoint
         Panel4.Visible = True
-        MenuItem27.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem36.Text = FillerSeqNoAdd("OK", ThisYear)
-        Label9.Text = FillerSeqNoAdd("New Name", ThisYear) & "(" & FillerSeqNoAdd("ReName", ThisYear) & ")"
+        MenuItem27.Text = Translate("Done", LanguageCode)
+        MenuItem36.Text = Translate("OK", LanguageCode)
+        Label9.Text = Translate("New Name", LanguageCode) & "(" & Translate("ReName", LanguageCode) & ")"
         TextBox9.Text = Label10.Text
         Me.Menu = MainMenu6
         ' Tab3 tells MenuItem36_Click which action to run: 29 renames, 32 creates a folder.
@@ -524,9 +524,9 @@ EachOutLoop1010:
         Panel2.Visible = False
         Panel4.Visible = True
         Panel4.Location = Bpoint
-        MenuItem27.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem36.Text = FillerSeqNoAdd("OK", ThisYear)
-        Label9.Text = FillerSeqNoAdd("New Directory", ThisYear)
+        MenuItem27.Text = Translate("Done", LanguageCode)
+        MenuItem36.Text = Translate("OK", LanguageCode)
+        Label9.Text = Translate("New Directory", LanguageCode)
         Label10.Text = ""
         TextBox9.Text = "NewDir"
         Me.Menu = MainMenu6
@@ -597,8 +597,8 @@ EachOutLoop1010:
                 RenameFile(T3, T10)
                 If RUNER = 1 Then
                     ShowWaitCursor1()
-                    Filler = FillerSeqNoAdd("Access is denied", ThisYear)
-                    MsgBox(Filler, , Smes1)
+                    Filler = Translate("Access is denied", LanguageCode)
+                    MsgBox(Filler, , MsgTitle)
                     Exit Sub
                 End If
             Else
@@ -608,8 +608,8 @@ EachOutLoop1010:
                 CreateDirectory(TextBox9.Text)
                 If RUNER = 1 Then
                     ShowWaitCursor1()
-                    Filler = FillerSeqNoAdd("Access is denied", ThisYear)
-                    MsgBox(Filler, , Smes1)
+                    Filler = Translate("Access is denied", LanguageCode)
+                    MsgBox(Filler, , MsgTitle)
                     Exit Sub
                 End If
             End If
@@ -633,8 +633,8 @@ EachOutLoop1010:
             ShowWaitCursor1()
         Catch ex As Exception
             ShowWaitCursor1()
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Network connect fail", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Me.Text = Rt4
         End Try
 
@@ -656,8 +656,8 @@ EachOutLoop1010:
         Dim T10 As String
         Dim Rt5 As String
 
-        A8 = FillerSeqNoAdd("Do you want to Delete?", ThisYear)
-        A = MsgBox(A8, MsgBoxStyle.YesNo, Smes1)
+        A8 = Translate("Do you want to Delete?", LanguageCode)
+        A = MsgBox(A8, MsgBoxStyle.YesNo, MsgTitle)
         If A = MsgBoxResult.No Then Exit Sub
         If AryFile1.Count > 0 Then Rt5 = AryFile1(0) Else Rt5 = "\"
         T1 = Rt5.Substring(0, 1)
@@ -698,8 +698,8 @@ EachOutLoop1010:
             RemoveDirectory(Rt3)
 
             If RUNER = 1 Then
-                Filler = FillerSeqNoAdd("Access is denied", ThisYear)
-                MsgBox(Filler, , Smes1)
+                Filler = Translate("Access is denied", LanguageCode)
+                MsgBox(Filler, , MsgTitle)
                 ' On refusal the parent is listed anyway, so the screen leaves the folder that
                 ' could not be deleted.
                 ChangDir(T10, "")
@@ -729,12 +729,12 @@ EachOutLoop1010:
             Bmp2 = New System.Drawing.Bitmap(448, 128)
             LineNOa1 = 1
             InitDraw31()
-            Filler = FillerSeqNoAdd("Transfer successful", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Transfer successful", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Me.Text = Rt4
         Catch ex As Exception
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Network connect fail", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Me.Text = Rt4
         End Try
 

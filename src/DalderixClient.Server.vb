@@ -21,13 +21,13 @@ Partial Public Class DalderixClient
         Panel1.Visible = False
         Panel101.Location = New Point(0, 0)
         Panel101.Visible = True
-        MenuItem101.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem102.Text = FillerSeqNoAdd("Menu", ThisYear)
-        MenuItem103.Text = FillerSeqNoAdd("Run Server", ThisYear)
-        MenuItem104.Text = FillerSeqNoAdd("Stop Server", ThisYear)
-        MenuItem105.Text = FillerSeqNoAdd("Home Directory", ThisYear)
-        MenuItem106.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem107.Text = FillerSeqNoAdd("Accept", ThisYear)
+        MenuItem101.Text = Translate("Done", LanguageCode)
+        MenuItem102.Text = Translate("Menu", LanguageCode)
+        MenuItem103.Text = Translate("Run Server", LanguageCode)
+        MenuItem104.Text = Translate("Stop Server", LanguageCode)
+        MenuItem105.Text = Translate("Home Directory", LanguageCode)
+        MenuItem106.Text = Translate("Done", LanguageCode)
+        MenuItem107.Text = Translate("Accept", LanguageCode)
         Me.Menu = MainMenu101
         Label101.Text = "127.0.0.1"
         Try
@@ -56,7 +56,7 @@ Partial Public Class DalderixClient
         Try
             ListView101.Columns.Clear()
             ListView101.FullRowSelect = True
-            ListView101.Columns.Add(New ColHeader(FillerSeqNoAdd("Home Directory", ThisYear), 238, HorizontalAlignment.Left, True))
+            ListView101.Columns.Add(New ColHeader(Translate("Home Directory", LanguageCode), 238, HorizontalAlignment.Left, True))
             ListView101.Items.Clear()
             ListView101.Items.Add(Path.GetFullPath(TextBox102.Text))
             ListView101.Items.Add("..")
@@ -67,8 +67,8 @@ Partial Public Class DalderixClient
             ListView101.BringToFront()
             Me.Menu = MainMenu102
         Catch ex As Exception
-            Filler = FillerSeqNoAdd("File not found", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("File not found", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
         End Try
     End Sub
 
@@ -97,8 +97,8 @@ Partial Public Class DalderixClient
     ''' </summary>
     Private Sub MenuItem103_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem103.Click
         If NoReg = 2 Then
-            Filler = FillerSeqNoAdd("expired", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("expired", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Exit Sub
         End If
         If Not m_clsBackgroundThread Is Nothing AndAlso m_clsBackgroundThread.IsAlive Then Exit Sub
@@ -112,8 +112,8 @@ Partial Public Class DalderixClient
             ServerSocket.Bind(New IPEndPoint(IPAddress.Any, ServerListPort))
             ServerSocket.Listen(5)
         Catch ex As Exception
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Network connect fail", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Exit Sub
         End Try
         m_clsBackgroundThread = New Thread(AddressOf ServerListen)

@@ -19,7 +19,7 @@ Partial Public Class DalderixClient
     ''' This runs at start-up. It reads the device ID, creates the data folders beside the
     ''' executable, loads the language and server settings, then checks the key or the trial period.
     ''' </summary>
-    Private Sub smarteActivitiesmain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DalderixClient_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ShowWaitCursor()
         LineNOB1 = 0
         Dim keeplip(20) As Integer
@@ -126,8 +126,8 @@ Partial Public Class DalderixClient
                 file.Close()
             End If
             filedir = New StreamReader(OpenDataDirTemp & "\" & "DalderixFTPClentSetLang.txt", System.Text.Encoding.UTF8)
-            ' Only the first line is used. If reading fails, ThisYear keeps its earlier value.
-            ThisYear = filedir.ReadLine.ToString
+            ' Only the first line is used. If reading fails, LanguageCode keeps its earlier value.
+            LanguageCode = filedir.ReadLine.ToString
             filedir.Close()
         Catch ex As Exception
         End Try
@@ -168,7 +168,7 @@ Partial Public Class DalderixClient
 
         Dim tmpseqno As String
         Dim seqnoins As String
-        CheckS(ThisYear)
+        SetLanguage(LanguageCode)
 
         Try
             Dim oRegKey As OpenNETCF.Win32.RegistryKey = OpenNETCF.Win32.Registry.CurrentUser.OpenSubKey("Software\DalderixFTP\subkey", False)
@@ -345,7 +345,7 @@ Partial Public Class DalderixClient
                         NoReg = 2
                     End If
                     If NoReg = 2 Then
-                        tmptext = FillerSeqNoAdd("expired", ThisYear)
+                        tmptext = Translate("expired", LanguageCode)
                         Me.Text = tmptext
                     Else
                         thistime4 = DateDiff(DateInterval.Day, Now.Date, thistime3)
@@ -354,20 +354,20 @@ Partial Public Class DalderixClient
                         ' date already past.
                         If thistime4 > 20 Or thistime4 < -1 Then
                             NoReg = 2
-                            tmptext = FillerSeqNoAdd("expired", ThisYear)
+                            tmptext = Translate("expired", LanguageCode)
                             Me.Text = tmptext
                         Else
-                            tmptext = FillerSeqNoAdd("trial", ThisYear) & "(" & thistime4 & " Day)"
+                            tmptext = Translate("trial", LanguageCode) & "(" & thistime4 & " Day)"
                             Me.Text = tmptext
                         End If
                     End If
                 Catch ex3 As Exception
                     NoReg = 2
-                    tmptext = FillerSeqNoAdd("expired", ThisYear)
+                    tmptext = Translate("expired", LanguageCode)
                     Me.Text = tmptext
                 End Try
             Else
-                tmptext = FillerSeqNoAdd("DalderixFTP", ThisYear)
+                tmptext = Translate("DalderixFTP", LanguageCode)
                 Me.Text = tmptext
             End If
             ' abc is the ID character tested above, or Nothing if reading the ID failed first.
@@ -392,7 +392,7 @@ Partial Public Class DalderixClient
             ShowWaitCursor1()
         Catch ex As Exception
             ShowWaitCursor1()
-            tmptext = FillerSeqNoAdd("trial", ThisYear)
+            tmptext = Translate("trial", LanguageCode)
             Me.Text = tmptext
             NoReg = 1
         End Try
@@ -404,55 +404,55 @@ Partial Public Class DalderixClient
     ''' here.
     ''' </summary>
     Private Sub MenuItem55_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem55.Click
-        ThisYear = "(E)"
-        CheckS(ThisYear)
+        LanguageCode = "(E)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem56_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem56.Click
-        ThisYear = "(F)"
-        CheckS(ThisYear)
+        LanguageCode = "(F)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem57_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem57.Click
-        ThisYear = "(G)"
-        CheckS(ThisYear)
+        LanguageCode = "(G)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem58_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem58.Click
-        ThisYear = "(I)"
-        CheckS(ThisYear)
+        LanguageCode = "(I)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem59_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem59.Click
-        ThisYear = "(S)"
-        CheckS(ThisYear)
+        LanguageCode = "(S)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem60.Click
-        ThisYear = "(P)"
-        CheckS(ThisYear)
+        LanguageCode = "(P)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem61_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem61.Click
-        ThisYear = "(J)"
-        CheckS(ThisYear)
+        LanguageCode = "(J)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem62_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem62.Click
-        ThisYear = "(T)"
-        CheckS(ThisYear)
+        LanguageCode = "(T)"
+        SetLanguage(LanguageCode)
     End Sub
 
     Private Sub MenuItem63_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem63.Click
-        ThisYear = "(C)"
-        CheckS(ThisYear)
+        LanguageCode = "(C)"
+        SetLanguage(LanguageCode)
     End Sub
 
     ''' <summary>
     ''' This clears the check mark on every language item. It is declared as a Function but returns
     ''' no value, so callers get Nothing.
     ''' </summary>
-    Public Function CheckF()
+    Public Function UncheckLanguages()
 
         MenuItem55.Checked = False
         MenuItem56.Checked = False

@@ -12,8 +12,8 @@ Partial Public Class DalderixClient
     ''' </summary>
     Private Sub MenuItem18_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
         If NoReg = 2 Then
-            Filler = FillerSeqNoAdd("expired", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("expired", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Exit Sub
         End If
         Try
@@ -24,8 +24,8 @@ Partial Public Class DalderixClient
             End If
         Catch ex As Exception
             ShowWaitCursor1()
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Network connect fail", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
             Exit Sub
         End Try
 
@@ -34,7 +34,7 @@ Partial Public Class DalderixClient
         WriteUnitData(OpenDataDirTemp & "\ClientPasswordData.txt", TextBox4.Text)
 
         FillerS3 = m_sRemoteHost
-        FillerS4 = FillerSeqNoAdd("Local", ThisYear)
+        FillerS4 = Translate("Local", LanguageCode)
         AryFile1.Sort()
         ReDim FillerSortby1(AryFile1.Count - 1)
         CountdA1 = 0
@@ -47,20 +47,20 @@ Partial Public Class DalderixClient
         Panel1.Visible = False
         Panel2.Location = New Point(0, 0)
         Panel2.Visible = True
-        MenuItem20.Text = FillerSeqNoAdd("Done", ThisYear)
-        MenuItem23.Text = FillerSeqNoAdd("Menu", ThisYear)
-        MenuItem24.Text = FillerSeqNoAdd("Download", ThisYear)
-        MenuItem12.Text = FillerSeqNoAdd("File", ThisYear)
-        MenuItem34.Text = FillerSeqNoAdd("All selected", ThisYear)
-        MenuItem35.Text = FillerSeqNoAdd("All unselected", ThisYear)
-        MenuItem11.Text = FillerSeqNoAdd("Upload", ThisYear)
-        MenuItem3.Text = FillerSeqNoAdd("All selected", ThisYear)
-        MenuItem5.Text = FillerSeqNoAdd("All unselected", ThisYear)
-        MenuItem8.Text = FillerSeqNoAdd("View image(>= 100K)", ThisYear)
-        MenuItem26.Text = FillerSeqNoAdd("Delete", ThisYear)
-        MenuItem29.Text = FillerSeqNoAdd("ReName", ThisYear)
-        MenuItem32.Text = FillerSeqNoAdd("Createdirectory", ThisYear)
-        MenuItem33.Text = FillerSeqNoAdd("RemoveDirectory", ThisYear)
+        MenuItem20.Text = Translate("Done", LanguageCode)
+        MenuItem23.Text = Translate("Menu", LanguageCode)
+        MenuItem24.Text = Translate("Download", LanguageCode)
+        MenuItem12.Text = Translate("File", LanguageCode)
+        MenuItem34.Text = Translate("All selected", LanguageCode)
+        MenuItem35.Text = Translate("All unselected", LanguageCode)
+        MenuItem11.Text = Translate("Upload", LanguageCode)
+        MenuItem3.Text = Translate("All selected", LanguageCode)
+        MenuItem5.Text = Translate("All unselected", LanguageCode)
+        MenuItem8.Text = Translate("View image(>= 100K)", LanguageCode)
+        MenuItem26.Text = Translate("Delete", LanguageCode)
+        MenuItem29.Text = Translate("ReName", LanguageCode)
+        MenuItem32.Text = Translate("Createdirectory", LanguageCode)
+        MenuItem33.Text = Translate("RemoveDirectory", LanguageCode)
         Me.Menu = MainMenu4
         ShowWaitCursor1()
     End Sub
@@ -128,7 +128,7 @@ Partial Public Class DalderixClient
     ''' </summary>
     Private Sub MenuItem26_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem26.Click
         Dim Rt3 As String = RemoteDir()
-        If MsgBox(FillerSeqNoAdd("Do you want to Delete?", ThisYear), MsgBoxStyle.YesNo, Smes1) = MsgBoxResult.No Then Exit Sub
+        If MsgBox(Translate("Do you want to Delete?", LanguageCode), MsgBoxStyle.YesNo, MsgTitle) = MsgBoxResult.No Then Exit Sub
         ShowWaitCursor()
         Try
             RUNER = 0
@@ -138,13 +138,13 @@ Partial Public Class DalderixClient
             ListRemote(Rt3)
             ShowWaitCursor1()
             If RUNER = 1 Then
-                Filler = FillerSeqNoAdd("Access is denied", ThisYear)
-                MsgBox(Filler, , Smes1)
+                Filler = Translate("Access is denied", LanguageCode)
+                MsgBox(Filler, , MsgTitle)
             End If
         Catch ex As Exception
             ShowWaitCursor1()
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
-            MsgBox(Filler, , Smes1)
+            Filler = Translate("Network connect fail", LanguageCode)
+            MsgBox(Filler, , MsgTitle)
         End Try
     End Sub
 
@@ -164,8 +164,8 @@ Partial Public Class DalderixClient
 
     Private Sub NothingMarked()
         ShowWaitCursor1()
-        Filler = FillerSeqNoAdd("File not found", ThisYear) & "(" & FillerSeqNoAdd("Unseleted", ThisYear) & ")"
-        MsgBox(Filler, , Smes1)
+        Filler = Translate("File not found", LanguageCode) & "(" & Translate("Unseleted", LanguageCode) & ")"
+        MsgBox(Filler, , MsgTitle)
     End Sub
 
     ''' <summary>
@@ -194,11 +194,11 @@ Partial Public Class DalderixClient
     Private Sub TransferDone()
         ShowWaitCursor1()
         If RUNER = 1 Then
-            Filler = FillerSeqNoAdd("Network connect fail", ThisYear)
+            Filler = Translate("Network connect fail", LanguageCode)
         Else
-            Filler = FillerSeqNoAdd("Transfer successful", ThisYear)
+            Filler = Translate("Transfer successful", LanguageCode)
         End If
-        MsgBox(Filler, , Smes1)
+        MsgBox(Filler, , MsgTitle)
     End Sub
 
 #End Region

@@ -1,8 +1,8 @@
 Module Module1
 
-    Public Smes1 As String
+    Public MsgTitle As String
 
-    Public ThisYear As String
+    Public LanguageCode As String
     Public LimitUser As String
 
     Public OpenDataDir As String
@@ -72,10 +72,10 @@ Module Module1
     ''' Looks up SeqNoS in Data\DalderixFTPTranslate.txt and returns the text stored for it. SeqNoS
     ''' comes back unchanged when SeqNoL is Nothing, when no key matches, or when no text is found.
     ''' As a side effect it sets OpenDataDir and creates the Temp, Tracking, Server and Data folders
-    ''' beside the executable. If anything throws, the error is shown in a message box titled Smes1
+    ''' beside the executable. If anything throws, the error is shown in a message box titled MsgTitle
     ''' and the function returns Nothing.
     ''' </summary>
-    Public Function FillerSeqNoAdd(ByVal SeqNoS As String, ByVal SeqNoL As String) As String
+    Public Function Translate(ByVal SeqNoS As String, ByVal SeqNoL As String) As String
         Dim SeqNoA As String
 
         Dim FillerCommand As String
@@ -291,7 +291,7 @@ Module Module1
             abmp = Nothing
             Return SeqNoS
         Catch ex As Exception
-            MsgBox(ex.ToString, , Smes1)
+            MsgBox(ex.ToString, , MsgTitle)
         End Try
 
     End Function
