@@ -11,7 +11,7 @@ Imports System.Runtime.InteropServices
 Partial Public Class DalderixClient
     Inherits System.Windows.Forms.Form
 
-    Public Function WriteIniIP()
+    Public Function WritePickLists()
 
         ' Each list file is created only when missing, so values saved later are never
         ' overwritten here.
@@ -32,27 +32,27 @@ Partial Public Class DalderixClient
         End If
 
     End Function
-    Public Function ReadTimeData(ByVal Strt1 As String, ByVal Strt2 As String)
+    Public Function ShowPickList(ByVal ListFile As String, ByVal ListName As String)
 
         Dim Strt3 As String
         Dim FileLenght As Integer
         Dim TFF As Font
         Dim Dn1 As Integer
 
-        If File.Exists(Strt1.Replace("\", "/")) Then
-            Dim RsRead As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
+        If File.Exists(ListFile.Replace("\", "/")) Then
+            Dim RsRead As StreamReader = New StreamReader(ListFile, System.Text.Encoding.UTF8)
             FileLenght = CInt(RsRead.BaseStream.Length)
             RsRead.Close()
             ' Files shorter than 5 bytes are deleted before the read below, and a missing file
             ' shows as an empty list.
             If FileLenght < 5 Then
-                File.Delete(Strt1.Replace("\", "/"))
+                File.Delete(ListFile.Replace("\", "/"))
             End If
         End If
 
         Strt3 = ","
-        If File.Exists(Strt1.Replace("\", "/")) Then
-            Dim Rs As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
+        If File.Exists(ListFile.Replace("\", "/")) Then
+            Dim Rs As StreamReader = New StreamReader(ListFile, System.Text.Encoding.UTF8)
             Strt3 = Rs.ReadLine.ToString()
             Rs.Close()
         End If
@@ -65,22 +65,22 @@ Partial Public Class DalderixClient
         TFF = New Font("Arial", 12, FontStyle.Regular)
         ListView1.Font = TFF
         ListView1.FullRowSelect = True
-        ListView1.Columns.Add(New ColHeader(Translate(Strt2, LanguageCode), 238, HorizontalAlignment.Left, True))
+        ListView1.Columns.Add(New ColHeader(Translate(ListName, LanguageCode), 238, HorizontalAlignment.Left, True))
 
-        Dim DirTimeSeperater As String
-        DirTimeSeperater = ","
+        Dim Separator As String
+        Separator = ","
         ListView1.Items.Clear()
 
         Dim Current As Integer
         Dim Previous As Integer
         Dim OutText() As String
-        Dn1 = Strt3.IndexOf(DirTimeSeperater)
+        Dn1 = Strt3.IndexOf(Separator)
         If Dn1 < 0 Then
             GoTo Loop3
         End If
         Previous = 0
         Do
-            Current = Strt3.IndexOf(DirTimeSeperater, Previous)
+            Current = Strt3.IndexOf(Separator, Previous)
             If Current >= 0 Then
                 If Current > Previous Then
                     ReDim OutText(0)
@@ -95,7 +95,7 @@ Loop3:
         Me.MenuItem10.Text = Translate("Done", LanguageCode)
         Me.MenuItem28.Text = Translate("Return", LanguageCode)
 
-        Strt3 = Translate(Strt2, LanguageCode)
+        Strt3 = Translate(ListName, LanguageCode)
         Me.Menu = MainMenu2
         ' The header shows the label followed by the item count.
         ListView1.Columns.Item(0).Text = Strt3 & ListView1.Items.Count
@@ -134,9 +134,9 @@ Loop3:
         PictureBox1.Visible = True
         ListView1.Visible = False
 
-        ' Tab6 records which box opened the list: 101 is TextBox1, 103 TextBox3 and 104
+        ' PickListFor records which box opened the list: 101 is TextBox1, 103 TextBox3 and 104
         ' TextBox4.
-        Select Case Tab6
+        Select Case PickListFor
             Case Is = 101
                 TextBox1.Focus()
             Case Is = 103
@@ -150,15 +150,15 @@ Loop3:
         Dim Ls1 As Integer
         Ls1 = ListView1.SelectedIndices.Count
         If Ls1 > 0 Then
-            LView1 = ListView1.FocusedItem.Index()
+            PickedRow = ListView1.FocusedItem.Index()
         End If
     End Sub
 
     Private Sub MenuItem28_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem28.Click
-        ' LView1 is set only when a row is selected, so it is checked against the current item
+        ' PickedRow is set only when a row is selected, so it is checked against the current item
         ' count before use.
-        If LView1 < 0 Then GoTo Loop3
-        If LView1 >= ListView1.Items.Count Then GoTo Loop3
+        If PickedRow < 0 Then GoTo Loop3
+        If PickedRow >= ListView1.Items.Count Then GoTo Loop3
 
         Me.Menu = MainMenu1
         Label1.Visible = True
@@ -175,17 +175,17 @@ Loop3:
         PictureBox1.Visible = True
         ListView1.Visible = False
 
-        Select Case Tab6
+        Select Case PickListFor
             Case Is = 101
-                TextBox1.Text = ListView1.Items(LView1).SubItems(0).Text
+                TextBox1.Text = ListView1.Items(PickedRow).SubItems(0).Text
 
                 TextBox1.Focus()
             Case Is = 103
-                TextBox3.Text = ListView1.Items(LView1).SubItems(0).Text
+                TextBox3.Text = ListView1.Items(PickedRow).SubItems(0).Text
 
                 TextBox3.Focus()
             Case Is = 104
-                TextBox4.Text = ListView1.Items(LView1).SubItems(0).Text
+                TextBox4.Text = ListView1.Items(PickedRow).SubItems(0).Text
                 TextBox4.Focus()
         End Select
 Loop3:
@@ -564,21 +564,21 @@ loop3:
     End Sub
 
 
-    Public Function WriteUnitData(ByVal Strt1 As String, ByVal Strt2 As String)
+    Public Function SavePickListEntry(ByVal ListFile As String, ByVal Entry As String)
 
         Dim Strt3 As String
         Dim FileLenght As Integer
 
-        Strt3 = "," & Strt2 & ","
+        Strt3 = "," & Entry & ","
 
         Dim RsW As StreamWriter
-        If File.Exists(Strt1.Replace("\", "/")) = False Then
-            RsW = New StreamWriter(Strt1, False, System.Text.Encoding.UTF8)
+        If File.Exists(ListFile.Replace("\", "/")) = False Then
+            RsW = New StreamWriter(ListFile, False, System.Text.Encoding.UTF8)
             RsW.WriteLine(Strt3)
             RsW.Close()
         Else
 
-            Dim Rs As StreamReader = New StreamReader(Strt1, System.Text.Encoding.UTF8)
+            Dim Rs As StreamReader = New StreamReader(ListFile, System.Text.Encoding.UTF8)
             Filler = Rs.ReadLine.ToString()
             Rs.Close()
 
@@ -589,7 +589,7 @@ loop3:
             ' A new value goes to the front, so the list runs newest first: ",b,a," plus "c"
             ' gives ",c,b,a,".
             If Dn1 < 0 Then
-                Filler = "," & Strt2 & Filler
+                Filler = "," & Entry & Filler
                 ' Past 1000 characters the last entry is dropped: the comma search starts
                 ' before the trailing comma, so ",x,y,z," becomes ",x,y,". Only one entry goes
                 ' per call.
@@ -598,7 +598,7 @@ loop3:
                     RX1 = Filler.LastIndexOf(",", Filler.Length - 2)
                     Filler = Filler.Substring(0, RX1 + 1)
                 End If
-                RsW = New StreamWriter(Strt1, False, System.Text.Encoding.UTF8)
+                RsW = New StreamWriter(ListFile, False, System.Text.Encoding.UTF8)
                 RsW.WriteLine(Filler)
                 RsW.Close()
                 GoTo Loop3
@@ -607,8 +607,8 @@ loop3:
             ' ",a,b,". At position 0 it is already first and the file is left as it is.
             If Dn1 > 0 Then
                 Filler = Filler.Replace(Strt3, ",")
-                Filler = "," & Strt2 & Filler
-                RsW = New StreamWriter(Strt1, False, System.Text.Encoding.UTF8)
+                Filler = "," & Entry & Filler
+                RsW = New StreamWriter(ListFile, False, System.Text.Encoding.UTF8)
                 RsW.WriteLine(Filler)
                 RsW.Close()
                 GoTo Loop3

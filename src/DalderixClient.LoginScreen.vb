@@ -541,58 +541,58 @@ Partial Public Class DalderixClient
     End Function
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Tab6 = 101
+        PickListFor = 101
 
         Dim FileName As String = OpenDataDirTemp & "\ClientIPAddressData.txt"
         Dim wType As String = "IPAddress"
-        Call ReadTimeData(FileName, wType)
+        Call ShowPickList(FileName, wType)
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Tab6 = 103
+        PickListFor = 103
 
         Dim FileName As String = OpenDataDirTemp & "\ClientUserIDData.txt"
         Dim wType As String = "UserID"
-        Call ReadTimeData(FileName, wType)
+        Call ShowPickList(FileName, wType)
 
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Tab6 = 104
+        PickListFor = 104
 
         Dim FileName As String = OpenDataDirTemp & "\ClientPasswordData.txt"
         Dim wType As String = "Password"
-        Call ReadTimeData(FileName, wType)
+        Call ShowPickList(FileName, wType)
     End Sub
 
     Private Sub TextBox1_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Tab6 = 101
+            PickListFor = 101
 
             Dim FileName As String = OpenDataDirTemp & "\ClientIPAddressData.txt"
             Dim wType As String = "IPAddress"
-            Call ReadTimeData(FileName, wType)
+            Call ShowPickList(FileName, wType)
         End If
     End Sub
 
     Private Sub TextBox3_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox3.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Tab6 = 103
+            PickListFor = 103
 
             Dim FileName As String = OpenDataDirTemp & "\ClientUserIDData.txt"
             Dim wType As String = "UserID"
-            Call ReadTimeData(FileName, wType)
+            Call ShowPickList(FileName, wType)
 
         End If
     End Sub
 
     Private Sub TextBox4_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox4.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Tab6 = 104
+            PickListFor = 104
 
             Dim FileName As String = OpenDataDirTemp & "\ClientPasswordData.txt"
             Dim wType As String = "Password"
-            Call ReadTimeData(FileName, wType)
+            Call ShowPickList(FileName, wType)
         End If
     End Sub
 

@@ -387,7 +387,7 @@ Partial Public Class DalderixClient
             Button1.Size = tmpseqDe
             Button2.Size = tmpseqDe
             Button3.Size = tmpseqDe
-            WriteIniIP()
+            WritePickLists()
 
             ShowWaitCursor1()
         Catch ex As Exception

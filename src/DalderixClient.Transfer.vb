@@ -29,9 +29,9 @@ Partial Public Class DalderixClient
             Exit Sub
         End Try
 
-        WriteUnitData(OpenDataDirTemp & "\ClientIPAddressData.txt", TextBox1.Text)
-        WriteUnitData(OpenDataDirTemp & "\ClientUserIDData.txt", TextBox3.Text)
-        WriteUnitData(OpenDataDirTemp & "\ClientPasswordData.txt", TextBox4.Text)
+        SavePickListEntry(OpenDataDirTemp & "\ClientIPAddressData.txt", TextBox1.Text)
+        SavePickListEntry(OpenDataDirTemp & "\ClientUserIDData.txt", TextBox3.Text)
+        SavePickListEntry(OpenDataDirTemp & "\ClientPasswordData.txt", TextBox4.Text)
 
         FillerS3 = m_sRemoteHost
         FillerS4 = Translate("Local", LanguageCode)

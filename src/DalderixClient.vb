@@ -122,13 +122,13 @@ Partial Public Class DalderixClient
     Dim Tab2, Tab21 As Integer
     Dim Tab4
     Dim Tab5
-    Dim Tab6
+    Dim PickListFor
     Dim Tab8
     Dim Tab9
     Dim Dc1 As Integer
     Dim PAllcount, Pcount
     Dim DgId1 As Integer
-    Dim LView1 As Integer
+    Dim PickedRow As Integer
     Dim LView2 As Integer
     Dim LView3 As Integer
     Dim LView4 As Integer
