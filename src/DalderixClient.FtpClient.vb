@@ -49,7 +49,7 @@ Partial Public Class DalderixClient
 #Region "FTP client"
 
     ''' <summary>
-    ''' Connects to m_sRemoteHost:m_iRemotePort and logs in. Run3 becomes 1 when the server's
+    ''' Connects to m_sRemoteHost:m_iRemotePort and logs in. UnixServer becomes 1 when the server's
     ''' SYST reply names UNIX, so callers send "/" paths. On any failure it returns False with
     ''' the server's reply or the error in m_sMessageString.
     ''' </summary>
@@ -70,9 +70,9 @@ Partial Public Class DalderixClient
             End If
             m_bLoggedIn = True
             SendCommand("SYST")
-            Run3 = 0
+            UnixServer = 0
             If m_sReply.ToUpper.IndexOf("UNIX") >= 0 Then
-                Run3 = 1
+                UnixServer = 1
             End If
             Return True
         Catch ex As Exception
@@ -121,21 +121,21 @@ Partial Public Class DalderixClient
             SendCommand("RNTO " & sNewFileName)
         End If
         If m_iRetValue <> 250 Then
-            RUNER = 1
+            Refused = 1
         End If
     End Sub
 
     Private Sub CreateDirectory(ByVal sDirName As String)
         SendCommand("MKD " & sDirName)
         If m_iRetValue <> 257 Then
-            RUNER = 1
+            Refused = 1
         End If
     End Sub
 
     Private Sub RemoveDirectory(ByVal sDirName As String)
         SendCommand("RMD " & sDirName)
         If m_iRetValue <> 250 Then
-            RUNER = 1
+            Refused = 1
         End If
     End Sub
 
@@ -147,7 +147,7 @@ Partial Public Class DalderixClient
         SendCommand(sCommand)
         If m_iRetValue <> 125 And m_iRetValue <> 150 Then
             DataSocket.Close()
-            RUNER = 1
+            Refused = 1
             Exit Sub
         End If
         If Sending Then
@@ -169,14 +169,14 @@ Partial Public Class DalderixClient
         DataSocket.Close()
         ReadReply()
         If m_iRetValue <> 226 And m_iRetValue <> 250 Then
-            RUNER = 1
+            Refused = 1
         End If
     End Sub
 
     Private Sub DeleteFile(ByVal sFileName As String)
         SendCommand("DELE " & sFileName)
         If m_iRetValue <> 250 Then
-            RUNER = 1
+            Refused = 1
         End If
     End Sub
 

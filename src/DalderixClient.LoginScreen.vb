@@ -206,7 +206,7 @@ Partial Public Class DalderixClient
             Panel5.Visible = True
             MenuItem16.Text = Translate("Done", LanguageCode)
             Panel2.Visible = False
-            Tab3 = 8
+            OpenedBy = 8
             Menu = MainMenu5
         Catch ex As Exception
             Call ShowWaitCursor1()
@@ -257,14 +257,14 @@ Partial Public Class DalderixClient
         PanelP2.Visible = True
         MenuItem16.Text = Translate("Done", LanguageCode)
         Panel1.Visible = False
-        Tab3 = 15
+        OpenedBy = 15
         Menu = MainMenu5
     End Sub
     Private Sub MenuItem16_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         PanelP2.Visible = False
         Panel3.Visible = False
         Panel5.Visible = False
-        If Tab3 = 8 Then
+        If OpenedBy = 8 Then
             Panel2.Visible = True
             Menu = MainMenu4
         Else
@@ -285,7 +285,7 @@ Partial Public Class DalderixClient
         Panel3.Location = p
         Panel3.Visible = True
         MenuItem16.Text = Translate("Done", LanguageCode)
-        Tab3 = 17
+        OpenedBy = 17
         Menu = MainMenu5
         Label11.Focus()
     End Sub

@@ -11,7 +11,7 @@ Imports OpenNETCF.Net
 Partial Public Class DalderixClient
     Inherits System.Windows.Forms.Form
 
-    Dim Tab3 As Object
+    Dim OpenedBy As Object
 
     Public Function ChangDir(ByVal Sno As String, _
                              ByVal Rs1 As String) As Int16
@@ -33,9 +33,9 @@ Partial Public Class DalderixClient
         Dim ArrayList1 As System.Collections.ArrayList
 
 
-        ' With Run3 = 1 the server is sent forward slashes. The path kept in the records (Sno)
+        ' With UnixServer = 1 the server is sent forward slashes. The path kept in the records (Sno)
         ' stays in backslash form.
-        If Run3 = 1 Then
+        If UnixServer = 1 Then
             T3A = Sno.Replace("\", "/")
         Else
             T3A = Sno
@@ -511,8 +511,8 @@ EachOutLoop1010:
         Label9.Text = Translate("New Name", LanguageCode) & "(" & Translate("ReName", LanguageCode) & ")"
         TextBox9.Text = Label10.Text
         Me.Menu = MainMenu6
-        ' Tab3 tells MenuItem36_Click which action to run: 29 renames, 32 creates a folder.
-        Tab3 = 29
+        ' OpenedBy tells MenuItem36_Click which action to run: 29 renames, 32 creates a folder.
+        OpenedBy = 29
         TextBox9.Focus()
     End Sub
 
@@ -530,7 +530,7 @@ EachOutLoop1010:
         Label10.Text = ""
         TextBox9.Text = "NewDir"
         Me.Menu = MainMenu6
-        Tab3 = 32
+        OpenedBy = 32
         TextBox9.Focus()
     End Sub
 
@@ -575,7 +575,7 @@ EachOutLoop1010:
 
         ShowWaitCursor()
         Try
-            If Tab3 = 29 Then
+            If OpenedBy = 29 Then
                 If Rt3 = "\" Then
                     T3 = Rt3 & Label10.Text
                 Else
@@ -587,26 +587,26 @@ EachOutLoop1010:
                 Else
                     T10 = Rt3 & "\" & TextBox9.Text
                 End If
-                If Run3 = 1 Then
+                If UnixServer = 1 Then
                     T3 = T3.Replace("\", "/")
                     T10 = T10.Replace("\", "/")
                 End If
-                ' RUNER is cleared before the call, and a value of 1 afterwards is taken as a
+                ' Refused is cleared before the call, and a value of 1 afterwards is taken as a
                 ' refusal. In that case the list and panel are left as they were.
-                RUNER = 0
+                Refused = 0
                 RenameFile(T3, T10)
-                If RUNER = 1 Then
+                If Refused = 1 Then
                     ShowWaitCursor1()
                     Filler = Translate("Access is denied", LanguageCode)
                     MsgBox(Filler, , MsgTitle)
                     Exit Sub
                 End If
             Else
-                RUNER = 0
+                Refused = 0
                 ' The name is passed as typed, so the folder is made relative to the current
                 ' directory.
                 CreateDirectory(TextBox9.Text)
-                If RUNER = 1 Then
+                If Refused = 1 Then
                     ShowWaitCursor1()
                     Filler = Translate("Access is denied", LanguageCode)
                     MsgBox(Filler, , MsgTitle)
@@ -690,14 +690,14 @@ EachOutLoop1010:
         Try
             ChangDir(T10, "..")
 
-            If Run3 = 1 Then
+            If UnixServer = 1 Then
                 Rt3 = Rt3.Replace("\", "/")
             End If
 
-            RUNER = 0
+            Refused = 0
             RemoveDirectory(Rt3)
 
-            If RUNER = 1 Then
+            If Refused = 1 Then
                 Filler = Translate("Access is denied", LanguageCode)
                 MsgBox(Filler, , MsgTitle)
                 ' On refusal the parent is listed anyway, so the screen leaves the folder that

@@ -71,7 +71,7 @@ Partial Public Class DalderixClient
     Private Sub MenuItem24_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
         ShowWaitCursor()
         Try
-            RUNER = 0
+            Refused = 0
             Dim Names As ArrayList = MarkedFiles(AryFile1, FillerSortby1)
             If Names.Count = 0 Then
                 NothingMarked()
@@ -87,7 +87,7 @@ Partial Public Class DalderixClient
             End If
             TransferDone()
         Catch ex As Exception
-            RUNER = 1
+            Refused = 1
             TransferDone()
         End Try
     End Sub
@@ -101,7 +101,7 @@ Partial Public Class DalderixClient
         Dim Rt3 As String = RemoteDir()
         ShowWaitCursor()
         Try
-            RUNER = 0
+            Refused = 0
             Dim Names As ArrayList = MarkedFiles(AryFile, FillerSortby)
             If Names.Count = 0 Then
                 NothingMarked()
@@ -109,7 +109,7 @@ Partial Public Class DalderixClient
             End If
             For Each T1 As String In Names
                 T3 = Rt3.TrimEnd("\"c) & "\" & T1
-                If Run3 = 1 Then
+                If UnixServer = 1 Then
                     T3 = T3.Replace("\", "/")
                 End If
                 TransferFile("STOR " & T3, FillerDir.TrimEnd("\"c) & "\" & T1, True)
@@ -117,7 +117,7 @@ Partial Public Class DalderixClient
             ListRemote(Rt3)
             TransferDone()
         Catch ex As Exception
-            RUNER = 1
+            Refused = 1
             TransferDone()
         End Try
     End Sub
@@ -131,13 +131,13 @@ Partial Public Class DalderixClient
         If MsgBox(Translate("Do you want to Delete?", LanguageCode), MsgBoxStyle.YesNo, MsgTitle) = MsgBoxResult.No Then Exit Sub
         ShowWaitCursor()
         Try
-            RUNER = 0
+            Refused = 0
             For Each T1 As String In MarkedFiles(AryFile1, FillerSortby1)
                 DeleteFile(T1)
             Next
             ListRemote(Rt3)
             ShowWaitCursor1()
-            If RUNER = 1 Then
+            If Refused = 1 Then
                 Filler = Translate("Access is denied", LanguageCode)
                 MsgBox(Filler, , MsgTitle)
             End If
@@ -193,7 +193,7 @@ Partial Public Class DalderixClient
 
     Private Sub TransferDone()
         ShowWaitCursor1()
-        If RUNER = 1 Then
+        If Refused = 1 Then
             Filler = Translate("Network connect fail", LanguageCode)
         Else
             Filler = Translate("Transfer successful", LanguageCode)

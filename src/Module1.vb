@@ -33,10 +33,10 @@ Module Module1
 
     Public IpAdd As String = ""
 
-    Public RUNER As Short = 0
+    Public Refused As Short = 0
     Public StartSeqNo As Integer = 0
     Public DelayNo As Integer = 180
-    Public Run3 As Short
+    Public UnixServer As Short
     Public Run4 As Short
 
 

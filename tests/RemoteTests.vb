@@ -8,7 +8,7 @@ Public Class RemoteTests
             LoginBoxes(Form, Server.Port, "user", "pass")
             Module1.AryFile1 = New ArrayList
             Form.ReadHost(0)
-            Assert.Equal(1S, Module1.Run3)
+            Assert.Equal(1S, Module1.UnixServer)
             Assert.Equal(0, RowOf(Module1.AryFile1, "fa.txt"))
             Assert.Equal(1, RowOf(Module1.AryFile1, "dsub"))
             Form.TextBox4.Text = "wrong"
@@ -98,7 +98,7 @@ Public Class RemoteTests
             Tap(Form.PictureBox2, 0)
             Assert.Equal(1, Module1.AryFile1.Count)
             Assert.Contains("Access is denied|", Click(Form.MenuItem33))
-            Assert.Equal(1S, Module1.RUNER)
+            Assert.Equal(1S, Module1.Refused)
             Assert.True(Directory.Exists(Path.Combine(Server.Root, "empty")))
         End Using
     End Sub

@@ -126,7 +126,7 @@ Public Class ServerTests
                 LoginBoxes(Form, Port, "tester", "x")
                 Module1.AryFile1 = New ArrayList
                 Form.ReadHost(0)
-                Assert.Equal(1S, Module1.Run3)
+                Assert.Equal(1S, Module1.UnixServer)
                 Assert.Equal(1, RowOf(Module1.AryFile1, "fmine.txt"))
                 Form.ChangDir("\folder", "folder")
                 Assert.Equal(0, RowOf(Module1.AryFile1, "a.."))
