@@ -35,7 +35,7 @@ Partial Public Class DalderixClient
     ''' <summary>
     ''' The 240x68 picture of the login screen.
     ''' </summary>
-    Public Function MakeBitmap6(ByVal abc As String) As Bitmap
+    Public Function LoginPicture(ByVal abc As String) As Bitmap
         Dim Bmp As New Bitmap(240, 68)
         Dim G As Graphics = Graphics.FromImage(Bmp)
         G.Clear(Color.White)

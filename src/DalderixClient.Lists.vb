@@ -241,7 +241,7 @@ Loop3:
 Loop3:
     End Function
 
-    Public Function OPenDir(ByVal Rs1 As String)
+    Public Function OpenDir(ByVal Rs1 As String)
 
         Call ShowWaitCursor()
         FillerDir = Rs1
@@ -484,7 +484,7 @@ Loop3:
         FillerC1 = System.Text.Encoding.UTF8.GetBytes(FillerC6)
 
         Dim Pathget As String
-        AryDir1 = FindSequence3A(FillerC1, 2)
+        AryDir1 = SplitFields(FillerC1, 2)
         ' Item 0 is the "B" or "W" prefix, so item 1 is the entry text starting with its type
         ' letter.
         Dir1 = CStr(AryDir1.Item(1))
@@ -506,7 +506,7 @@ Loop3:
 
             ReDim FillerC1(lenF1)
             FillerC1 = System.Text.Encoding.UTF8.GetBytes(Pathget)
-            AryDir1 = FindSequence3A(FillerC1, 2)
+            AryDir1 = SplitFields(FillerC1, 2)
 
             ' In a subfolder the first entry is the "a" parent entry, whose fourth field holds
             ' the current path. At the root there is no such entry and the path starts from
@@ -519,7 +519,7 @@ Loop3:
 
             End If
 
-            Call OPenDir(Pathget)
+            Call OpenDir(Pathget)
         ElseIf Dir1.Substring(0, 1) = "a" Then
             Hz1 = UpButtom1
             Hz2 = UpButtom
@@ -537,7 +537,7 @@ Loop3:
             Else
                 Pathget = Pathget.Substring(0, Fpno4)
             End If
-            Call OPenDir(Pathget)
+            Call OpenDir(Pathget)
         Else
             Hz1 = UpButtom1
             Hz2 = UpButtom
@@ -736,7 +736,7 @@ Loop3:
                         N2 = System.Text.Encoding.UTF8.GetBytes(Strt1).Length
                         ReDim FillerC4(N2)
                         FillerC4 = System.Text.Encoding.UTF8.GetBytes(Strt1)
-                        AryDir2 = FindSequence3A(FillerC4, 2)
+                        AryDir2 = SplitFields(FillerC4, 2)
 
 
                         FileD = CStr(AryDir2.Item(0))

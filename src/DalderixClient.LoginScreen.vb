@@ -155,7 +155,7 @@ Partial Public Class DalderixClient
             ILen = Encoding.UTF8.GetBytes(Temp4).Length
             ReDim wIB(ILen)
             wIB = Encoding.UTF8.GetBytes(Temp4)
-            List = FindSequence3A(wIB, 2)
+            List = SplitFields(wIB, 2)
             If Temp5 = "a" Then
                 Temp4 = CStr(List(3))
             Else
@@ -170,7 +170,7 @@ Partial Public Class DalderixClient
             ILen = Encoding.UTF8.GetBytes(Temp3).Length
             ReDim wIB(ILen)
             wIB = Encoding.UTF8.GetBytes(Temp3)
-            List = FindSequence3A(wIB, 2)
+            List = SplitFields(wIB, 2)
             Temp3 = CStr(List(0))
             Temp5 = Temp3.Substring(0, 1)
             If Temp5 = "f" Then
@@ -188,7 +188,7 @@ Partial Public Class DalderixClient
             If wostr.ToLower.IndexOf(".jpg") > 0 Or wostr.ToLower.IndexOf(".bmp") > 0 Or wostr.ToLower.IndexOf(".png") > 0 Or wostr.ToLower.IndexOf(".2bp") > 0 Or wostr.ToLower.IndexOf(".gif") > 0 Then
                 TextBox6.Visible = False
                 PictureBox4.Visible = True
-                PictureBox4.Image = MakeBitmap2(PictureBox4.Width, PictureBox4.Height, Temp4)
+                PictureBox4.Image = ScaledPicture(PictureBox4.Width, PictureBox4.Height, Temp4)
             ElseIf wostr.ToLower.IndexOf(".ini") > 0 Or wostr.ToLower.IndexOf(".csv") > 0 Or wostr.ToLower.IndexOf(".cfg") > 0 Or wostr.ToLower.IndexOf(".log") > 0 Or wostr.ToLower.IndexOf(".txt") > 0 Then
                 TextBox6.Visible = True
                 PictureBox4.Visible = False
@@ -214,7 +214,7 @@ Partial Public Class DalderixClient
             MsgBox(Filler, , MsgTitle)
         End Try
     End Sub
-    Public Function MakeBitmap2(ByVal width As Integer, ByVal height As Integer, ByVal s1 As String) As Bitmap
+    Public Function ScaledPicture(ByVal width As Integer, ByVal height As Integer, ByVal s1 As String) As Bitmap
         Dim ScaleY, ScaleH, ScaleRate As Single
         Dim DestRect, SourceRect As Rectangle
         Dim loadFile As New IO.FileStream(s1, IO.FileMode.Open, IO.FileAccess.Read)
@@ -507,7 +507,7 @@ Partial Public Class DalderixClient
         ObjIn.Close()
         Application.Exit()
     End Sub
-    Public Function FindSequence3A(ByVal list() As Byte, ByVal Dot1 As Short) As ArrayList
+    Public Function SplitFields(ByVal list() As Byte, ByVal Dot1 As Short) As ArrayList
         Dim I, IBLen, s2Len As Integer
         Dim s1 As String
         Dim s2(1) As Byte

@@ -95,7 +95,7 @@ Partial Public Class DalderixClient
                 C = System.Text.Encoding.UTF8.GetBytes(T1).Length
                 Dim T3(C) As Byte
                 T3 = System.Text.Encoding.UTF8.GetBytes(T1)
-                ArrayList1 = FindSequence3A(T3, 2)
+                ArrayList1 = SplitFields(T3, 2)
                 T3A = ArrayList1(0)
 
                 If T3A.Substring(0, 1) = "d" Then
@@ -340,7 +340,7 @@ EachOutLoop1010:
 
             Dim T1(A) As Byte
             T1 = System.Text.Encoding.UTF8.GetBytes(C)
-            ItemList = FindSequence3A(T1, 2)
+            ItemList = SplitFields(T1, 2)
             ' DisPlayNo1 rows carry the "B"/"W" prefix. So here field 1 is type plus name and
             ' field 4 is the directory path, one position later than in AryFile1 records.
             D = ItemList(1)
@@ -485,7 +485,7 @@ EachOutLoop1010:
         Dim T10(B) As Byte
         T10 = System.Text.Encoding.UTF8.GetBytes(T1)
 
-        ItemList = FindSequence3A(T10, 2)
+        ItemList = SplitFields(T10, 2)
         ' An empty list has no highlighted entry to rename.
         If ItemList.Count = 0 Then Exit Sub
         Rt6 = ItemList(0)
@@ -561,7 +561,7 @@ EachOutLoop1010:
 
         Dim T1(A) As Byte
         T1 = System.Text.Encoding.UTF8.GetBytes(Rt5)
-        ItemList = FindSequence3A(T1, 2)
+        ItemList = SplitFields(T1, 2)
 
         If T10 = "a" Then
             Rt3 = ItemList(3)
@@ -666,7 +666,7 @@ EachOutLoop1010:
 
         Dim T3(A) As Byte
         T3 = System.Text.Encoding.UTF8.GetBytes(Rt5)
-        ItemList = FindSequence3A(T3, 2)
+        ItemList = SplitFields(T3, 2)
 
         If T1 = "a" Then
             Rt3 = ItemList(3)

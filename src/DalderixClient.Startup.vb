@@ -150,7 +150,7 @@ Partial Public Class DalderixClient
         Dim thisRecordlng As Int16 = System.Text.Encoding.UTF8.GetBytes(tmptext).Length
         Dim tmprecord(thisRecordlng) As Byte
         tmprecord = System.Text.Encoding.UTF8.GetBytes(tmptext)
-        thisRecord = FindSequence3A(tmprecord, 2)
+        thisRecord = SplitFields(tmprecord, 2)
         ' Fields beyond the fourth are ignored. Missing fields leave their text boxes unchanged.
         For aa As Int16 = 0 To thisRecord.Count - 1
             Select Case aa
@@ -371,7 +371,7 @@ Partial Public Class DalderixClient
                 Me.Text = tmptext
             End If
             ' abc is the ID character tested above, or Nothing if reading the ID failed first.
-            PictureBox1.Image = MakeBitmap6(abc)
+            PictureBox1.Image = LoginPicture(abc)
 
             Dim np As New System.Drawing.Point
             np.X = 0

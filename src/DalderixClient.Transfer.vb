@@ -83,7 +83,7 @@ Partial Public Class DalderixClient
             If FillerDir = "\" Then
                 ReadLocal()
             Else
-                OPenDir(FillerDir)
+                OpenDir(FillerDir)
             End If
             TransferDone()
         Catch ex As Exception
@@ -173,7 +173,7 @@ Partial Public Class DalderixClient
     ''' </summary>
     Private Function RemoteDir() As String
         If AryFile1.Count > 0 AndAlso CStr(AryFile1(0)).Substring(0, 1) = "a" Then
-            Return FindSequence3A(Encoding.UTF8.GetBytes(CStr(AryFile1(0))), 2)(3)
+            Return SplitFields(Encoding.UTF8.GetBytes(CStr(AryFile1(0))), 2)(3)
         End If
         Return "\"
     End Function

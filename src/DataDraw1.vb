@@ -198,7 +198,7 @@ Public Class DataDraw1
                         Dim Assert3(j1) As Byte
                         Assert3 = System.Text.Encoding.UTF8.GetBytes(str2)
 
-                        Arraylist1 = FindSequence3A(Assert3, 2)
+                        Arraylist1 = SplitFields(Assert3, 2)
 
                         ' A local listing ("a" at the start of AryFile(0)) takes its base folder
                         ' from the fourth "^"-separated field. Any other listing is rooted at "\".
@@ -258,7 +258,7 @@ Public Class DataDraw1
                         Dim Assert3(j1) As Byte
                         Assert3 = System.Text.Encoding.UTF8.GetBytes(str2)
 
-                        Arraylist1 = FindSequence3A(Assert3, 2)
+                        Arraylist1 = SplitFields(Assert3, 2)
 
                         If filedir = "a" Then
                             str2 = Arraylist1(3) & "\" & vartemp1
@@ -328,7 +328,7 @@ Public Class DataDraw1
                         Dim Assert3(j1) As Byte
                         Assert3 = System.Text.Encoding.UTF8.GetBytes(str2)
 
-                        Arraylist1 = FindSequence3A(Assert3, 2)
+                        Arraylist1 = SplitFields(Assert3, 2)
 
                         If filedir = "a" Then
                             str2 = Arraylist1(3) & "\" & str4
@@ -405,7 +405,7 @@ Public Class DataDraw1
         ' it.
         g.DrawImage(Bmp1, chords.X, chords.Y)
     End Sub
-    Public Function FindSequence3A(ByVal list() As Byte, ByVal Dot1 As Int16) As ArrayList
+    Public Function SplitFields(ByVal list() As Byte, ByVal Dot1 As Int16) As ArrayList
         'Splits a byte array at every separator byte into a list of strings.
 
         Dim start As Integer = 0
@@ -448,6 +448,6 @@ Public Class DataDraw1
                 end1 = end1 + 1
             End If
         Next
-        FindSequence3A = array1
+        SplitFields = array1
     End Function
 End Class

@@ -261,7 +261,7 @@ Public Class DataDraw2
                         tete = System.Text.Encoding.UTF8.GetBytes(ReadFileS).Length
                         ReDim LineY(tete)
                         LineY = System.Text.Encoding.UTF8.GetBytes(ReadFileS)
-                        Values = FindSequence3A(LineY, 2)
+                        Values = SplitFields(LineY, 2)
 
 
                         If x1 = "a" Then
@@ -387,7 +387,7 @@ Public Class DataDraw2
     ''' fields ended by a separator are returned, and empty fields become "": "a^b^^c" gives "a",
     ''' "b" and "".
     ''' </summary>
-    Public Function FindSequence3A(ByVal list() As Byte, ByVal Dot1 As Short) As ArrayList
+    Public Function SplitFields(ByVal list() As Byte, ByVal Dot1 As Short) As ArrayList
         Dim Values As New ArrayList
         Dim LenValue As Integer
         Dim Counter As Integer

@@ -52,7 +52,7 @@ Public Class TransferTests
             Assert.Equal(1, Module1.AryFile1.Count)
 
             Dim Local As String = NewFolder("inside/", "inside/local.txt")
-            Form.OPenDir(Local)
+            Form.OpenDir(Local)
             Tap(Form.PictureBox3, 1)
             Assert.Equal(1, RowOf(Module1.AryFile, "flocal.txt"))
         End Using
@@ -66,7 +66,7 @@ Public Class TransferTests
         End Using
         Using Server As New FtpServer(Big), Form = Connected(Server)
             Assert.Equal(0, RowOf(Module1.AryFile1, "fbig.iso"))
-            Form.OPenDir(Big)
+            Form.OpenDir(Big)
             Assert.Equal(1, RowOf(Module1.AryFile, "fbig.iso"))
         End Using
         Directory.Delete(Big, True)
@@ -76,7 +76,7 @@ Public Class TransferTests
     Public Sub DownloadFetchesTheMarkedFilesIntoTheLocalFolder()
         Using Server As New FtpServer(NewFolder("one.txt", "two.txt", "three.txt")), Form = Connected(Server)
             Dim Local As String = NewFolder()
-            Form.OPenDir(Local)
+            Form.OpenDir(Local)
             Tap(Form.PictureBox2, 0)
             Tap(Form.PictureBox2, 2)
             Assert.Equal("Transfer successful|", Click(Form.MenuItem24))
@@ -99,7 +99,7 @@ Public Class TransferTests
         Using Server As New FtpServer(NewFolder("sub/")), Form = Connected(Server)
             Tap(Form.PictureBox2, 0)
             Dim Local As String = NewFolder("up.txt")
-            Form.OPenDir(Local)
+            Form.OpenDir(Local)
             Tap(Form.PictureBox3, 1)
             Assert.Equal("Transfer successful|", Click(Form.MenuItem11))
             Assert.Equal("content of up.txt", File.ReadAllText(Path.Combine(Server.Root, "sub", "up.txt")))
@@ -130,7 +130,7 @@ Public Class TransferTests
             Picture.Save(Path.Combine(Local, "pic.png"), Imaging.ImageFormat.Png)
         End Using
         Using Form = StartForm()
-            Form.OPenDir(Local)
+            Form.OpenDir(Local)
             Tap(Form.PictureBox3, 1)
             Form.MenuItem8.PerformClick()
             Assert.True(Form.Panel5.Visible)
