@@ -223,9 +223,9 @@ Loop3:
         Next
 
         AryFile.Sort()
-        ' FillerSortby holds one mark per entry, index for index with AryFile, and a reload
+        ' LocalMarks holds one mark per entry, index for index with AryFile, and a reload
         ' clears every mark.
-        ReDim FillerSortby(AryFile.Count - 1)
+        ReDim LocalMarks(AryFile.Count - 1)
         DataLong = 0
         UpButtom = 0
         Countd1 = 0
@@ -236,7 +236,7 @@ Loop3:
         Bmp1 = Nothing
         Bmp1 = New Bitmap(448, 128)
         LineNOa1 = 1
-        InitDraw3()
+        DrawLocalList()
         Tab2 = 21
 Loop3:
     End Function
@@ -273,7 +273,7 @@ Loop3:
         FiCen = Nothing
         CurrentDirectory = Nothing
         AryFile.Sort()
-        ReDim FillerSortby(AryFile.Count - 1)
+        ReDim LocalMarks(AryFile.Count - 1)
         DataLong = 0
         UpButtom = 0
         Countd1 = 0
@@ -281,11 +281,11 @@ Loop3:
         LineNOa1 = 1
         Bmp1 = Nothing
         Bmp1 = New Bitmap(448, 128)
-        InitDraw3()
+        DrawLocalList()
         Call ShowWaitCursor1()
     End Function
 
-    Private Sub InitDraw3()
+    Private Sub DrawLocalList()
 
         Dim L8 As Integer
         Dim Pb1 As PictureBox
@@ -298,7 +298,7 @@ Loop3:
 
         L8 = 0
         Do While True
-            DisPlayNo(L8) = ""
+            LocalRows(L8) = ""
             L8 = L8 + 1
             If L8 > 6 Then
                 Exit Do
@@ -339,7 +339,7 @@ Loop3:
             FillerS1 = FillerC1
             ' A marked row gets the suffix "S" only when it is a file; folders always get "N",
             ' even when marked.
-            If FillerSortby(Countd1) = 1 Then
+            If LocalMarks(Countd1) = 1 Then
                 If FillerS1.Substring(0, 1) = "f" Then
                     FillerS1 = FillerS1 & "S"
                 Else
@@ -352,16 +352,16 @@ Loop3:
             ' Slot 0 is the entry at Countd1 and slots 1 to 5 are the rows below it. "B^"
             ' marks the highlighted row (UpButtom) and "W^" the others.
             If UpButtom = 0 Then
-                DisPlayNo(L8) = "B^" & FillerS1 & "^"
+                LocalRows(L8) = "B^" & FillerS1 & "^"
                 FillerSeqNotext = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^") + 1))
                 EditFillerText = FillerC1
                 ' The '+' terms are added before '&' joins text, so the counter shows the
                 ' 1-based position, for example Countd1 2 and UpButtom 1 give "4/" and the
                 ' total.
-                DisPlayNo(10) = FillerS4 & ":" & Countd1 + 1 & "/" & AryFile.Count
+                LocalRows(10) = FillerS4 & ":" & Countd1 + 1 & "/" & AryFile.Count
                 CopyFillerC3 = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^")))
             Else
-                DisPlayNo(L8) = "W^" & FillerS1 & "^"
+                LocalRows(L8) = "W^" & FillerS1 & "^"
 
             End If
 
@@ -372,10 +372,10 @@ Loop3:
             GotNo1 = 0
             VScrollBar1.BringToFront()
             FillerC1 = ""
-            DisPlayNo(L8) = ""
+            LocalRows(L8) = ""
             FillerSeqNotext = ""
             EditFillerText = FillerC1
-            DisPlayNo(10) = FillerS4 & ":0/" & AryFile.Count
+            LocalRows(10) = FillerS4 & ":0/" & AryFile.Count
         End If
 
 
@@ -385,14 +385,14 @@ Loop3:
                 FillerS0 = ""
                 FillerS1 = ""
                 FillerS2 = ""
-                DisPlayNo(L8) = ""
+                LocalRows(L8) = ""
 
                 FillerC1 = CStr(AryFile.Item(Countd1 + L8))
                 kki1 = FillerC1.IndexOf("^")
                 CopyFillerC3 = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^")))
                 FillerS3 = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^")))
                 FillerS1 = FillerC1
-                If FillerSortby(Countd1 + L8) = 1 Then
+                If LocalMarks(Countd1 + L8) = 1 Then
                     If FillerS1.Substring(0, 1) = "f" Then
                         FillerS1 = FillerS1 & "S"
                     Else
@@ -403,14 +403,14 @@ Loop3:
                 End If
                 If L8 = UpButtom Then
 
-                    DisPlayNo(L8) = "B^" & FillerS1 & "^"
+                    LocalRows(L8) = "B^" & FillerS1 & "^"
                     FillerSeqNotext = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^") + 1))
                     EditFillerText = FillerC1
-                    DisPlayNo(10) = FillerS4 & ":" & Countd1 + 1 + UpButtom & "/" & AryFile.Count
+                    LocalRows(10) = FillerS4 & ":" & Countd1 + 1 + UpButtom & "/" & AryFile.Count
                     CopyFillerC3 = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^")))
 
                 Else
-                    DisPlayNo(L8) = "W^" & FillerS1 & "^"
+                    LocalRows(L8) = "W^" & FillerS1 & "^"
 
                 End If
             End If
@@ -464,10 +464,10 @@ Loop3:
 
 
         ' Each click on a row flips its mark between 0 and 1.
-        If FillerSortby(Countd1 + UpButtom) = 0 Then
-            FillerSortby(Countd1 + UpButtom) = 1
+        If LocalMarks(Countd1 + UpButtom) = 0 Then
+            LocalMarks(Countd1 + UpButtom) = 1
         Else
-            FillerSortby(Countd1 + UpButtom) = 0
+            LocalMarks(Countd1 + UpButtom) = 0
         End If
 
 
@@ -476,7 +476,7 @@ Loop3:
         Dim Dir1 As String
         Dim lenF1 As Integer
         Dim FillerC1 As Byte()
-        FillerC6 = DisPlayNo(Fpno4)
+        FillerC6 = LocalRows(Fpno4)
 
         lenF1 = System.Text.Encoding.UTF8.GetBytes(FillerC6).Length
 
@@ -493,7 +493,7 @@ Loop3:
             Hz1 = UpButtom1
             Hz2 = UpButtom
             LineNOa1 = 2
-            InitDraw3()
+            DrawLocalList()
             PictureBox3.Refresh()
             ' The highlighted row is drawn and held briefly before the folder listing replaces
             ' it.
@@ -524,7 +524,7 @@ Loop3:
             Hz1 = UpButtom1
             Hz2 = UpButtom
             LineNOa1 = 2
-            InitDraw3()
+            DrawLocalList()
             PictureBox3.Refresh()
             Thread.Sleep(200)
             ' The display row has its prefix in front, so the stored path is item 4 here.
@@ -542,7 +542,7 @@ Loop3:
             Hz1 = UpButtom1
             Hz2 = UpButtom
             LineNOa1 = 2
-            InitDraw3()
+            DrawLocalList()
 
         End If
 loop3:
@@ -557,7 +557,7 @@ loop3:
             Countd1 = VScrollBar1.Value
             LineNOa1 = 1
 
-            InitDraw3()
+            DrawLocalList()
         End If
 
 
@@ -620,20 +620,20 @@ Loop3:
         Dim L8 As Integer
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' Rebuilding the array sizes it to the current list, and every entry is then marked.
-        ReDim FillerSortby(AryFile.Count - 1)
+        ReDim LocalMarks(AryFile.Count - 1)
         For L8 = 0 To AryFile.Count - 1
-            FillerSortby(L8) = 1
+            LocalMarks(L8) = 1
         Next
         LineNOa1 = 1
-        InitDraw3()
+        DrawLocalList()
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub MenuItem5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
         ' ReDim without Preserve sets every mark back to 0.
-        ReDim FillerSortby(AryFile.Count - 1)
+        ReDim LocalMarks(AryFile.Count - 1)
         LineNOa1 = 1
-        InitDraw3()
+        DrawLocalList()
 
     End Sub
     Public Function ReadHost(ByVal Sno As Short) As Short

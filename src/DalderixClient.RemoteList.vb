@@ -160,11 +160,11 @@ EachOutLoop1010:
     End Sub
 
     ''' <summary>
-    ''' Builds the six visible row strings in DisPlayNo1(0..5), starting at entry CountdA1, and
-    ''' draws them into Bmp2. DisPlayNo1(10) gets the "position/total" text of the highlighted
+    ''' Builds the six visible row strings in RemoteRows(0..5), starting at entry CountdA1, and
+    ''' draws them into Bmp2. RemoteRows(10) gets the "position/total" text of the highlighted
     ''' row.
     ''' </summary>
-    Private Sub InitDraw31()
+    Private Sub DrawRemoteList()
 
         Dim A As Int32
         Dim B As Int32
@@ -188,7 +188,7 @@ EachOutLoop1010:
         ' Clears the rows first, so entries from a longer previous listing do not remain on
         ' screen.
         Do While A <= 6
-            DisPlayNo1(A) = ""
+            RemoteRows(A) = ""
             A += 1
         Loop
 
@@ -210,7 +210,7 @@ EachOutLoop1010:
 
             ' Only marked files get "S". Folders and the ".." entry are always drawn with "N",
             ' even when their flag is set.
-            If FillerSortby1(CountdA1) = 1 Then
+            If RemoteMarks(CountdA1) = 1 Then
                 If T3.Substring(0, 1) = "f" Then
                     T3 = T3 & "S"
                 Else
@@ -223,13 +223,13 @@ EachOutLoop1010:
             ' UpButtomA is the highlighted row. That row gets the prefix "B" and the others
             ' "W", and its record becomes EditFillerText1, which rename works from.
             If UpButtomA = 0 Then
-                DisPlayNo1(A) = "B^" & T3 & "^"
+                RemoteRows(A) = "B^" & T3 & "^"
                 FillerSeqNotext = Trim(T10.Substring(0, T10.IndexOf("^") + 1))
                 EditFillerText1 = T10
-                DisPlayNo1(10) = FillerS3 & ":" & (CountdA1 + 1).ToString & "/" & AryFile1.Count.ToString
+                RemoteRows(10) = FillerS3 & ":" & (CountdA1 + 1).ToString & "/" & AryFile1.Count.ToString
                 T4 = Trim(T10.Substring(0, T10.IndexOf("^")))
             Else
-                DisPlayNo1(A) = "W^" & T3 & "^"
+                RemoteRows(A) = "W^" & T3 & "^"
             End If
         Else
             GotNo1 = 1
@@ -238,10 +238,10 @@ EachOutLoop1010:
             GotNo1 = 0
             VScrollBar2.BringToFront()
             T10 = ""
-            DisPlayNo1(A) = ""
+            RemoteRows(A) = ""
             FillerSeqNotext = ""
             EditFillerText1 = T10
-            DisPlayNo1(10) = FillerS3 & ":" & "0/" & AryFile1.Count.ToString
+            RemoteRows(10) = FillerS3 & ":" & "0/" & AryFile1.Count.ToString
         End If
 
 
@@ -252,7 +252,7 @@ EachOutLoop1010:
                 T3 = ""
                 T4 = ""
 
-                DisPlayNo1(A) = ""
+                RemoteRows(A) = ""
 
                 T10 = AryFile1(CountdA1 + A)
                 T11 = T10.IndexOf("^")
@@ -262,7 +262,7 @@ EachOutLoop1010:
 
                 T3 = T10
 
-                If FillerSortby1(CountdA1 + A) = 1 Then
+                If RemoteMarks(CountdA1 + A) = 1 Then
                     If T3.Substring(0, 1) = "f" Then
                         T3 = T3 & "S"
                     Else
@@ -273,13 +273,13 @@ EachOutLoop1010:
                 End If
 
                 If A = UpButtomA Then
-                    DisPlayNo1(A) = "B^" & T3 & "^"
+                    RemoteRows(A) = "B^" & T3 & "^"
                     FillerSeqNotext = Trim(T10.Substring(0, T10.IndexOf("^") + 1))
                     EditFillerText1 = T10
-                    DisPlayNo1(10) = FillerS3 & ":" & (CountdA1 + 1 + UpButtomA).ToString & "/" & AryFile1.Count.ToString
+                    RemoteRows(10) = FillerS3 & ":" & (CountdA1 + 1 + UpButtomA).ToString & "/" & AryFile1.Count.ToString
                     T4 = Trim(T10.Substring(0, T10.IndexOf("^")))
                 Else
-                    DisPlayNo1(A) = "W^" & T3 & "^"
+                    RemoteRows(A) = "W^" & T3 & "^"
                 End If
 
             End If
@@ -328,20 +328,20 @@ EachOutLoop1010:
 
             ' A tap both selects the row and toggles its mark flag.
             UpButtomA = Point2
-            If FillerSortby1(CountdA1 + UpButtomA) = 0 Then
-                FillerSortby1(CountdA1 + UpButtomA) = 1
+            If RemoteMarks(CountdA1 + UpButtomA) = 0 Then
+                RemoteMarks(CountdA1 + UpButtomA) = 1
             Else
-                FillerSortby1(CountdA1 + UpButtomA) = 0
+                RemoteMarks(CountdA1 + UpButtomA) = 0
             End If
 
-            C = DisPlayNo1(Point2)
+            C = RemoteRows(Point2)
             ItemList = New System.Collections.ArrayList
             A = System.Text.Encoding.UTF8.GetBytes(C).Length
 
             Dim T1(A) As Byte
             T1 = System.Text.Encoding.UTF8.GetBytes(C)
             ItemList = SplitFields(T1, 2)
-            ' DisPlayNo1 rows carry the "B"/"W" prefix. So here field 1 is type plus name and
+            ' The rows of RemoteRows carry the "B"/"W" prefix. So here field 1 is type plus name and
             ' field 4 is the directory path, one position later than in AryFile1 records.
             D = ItemList(1)
 
@@ -351,7 +351,7 @@ EachOutLoop1010:
                 Hz1 = UpButtomA1
                 Hz2 = UpButtomA
                 LineNOa1 = 2
-                InitDraw31()
+                DrawRemoteList()
                 PictureBox2.Refresh()
                 ' The pause lets the highlighted row show before the blocking directory
                 ' change.
@@ -367,11 +367,11 @@ EachOutLoop1010:
                 ChangDir(Rt10, D.Substring(1))
 
                 AryFile1.Sort()
-                ' FillerSortby1 must stay the same length as AryFile1, because InitDraw31
+                ' RemoteMarks must stay the same length as AryFile1, because DrawRemoteList
                 ' indexes it by entry number. After every listing the list is sorted, the
                 ' marks are rebuilt for the new count and the scroll position goes back to the
                 ' top.
-                ReDim FillerSortby1(AryFile1.Count - 1)
+                ReDim RemoteMarks(AryFile1.Count - 1)
                 DataLong = 0
                 UpButtomA = 0
                 CountdA1 = 0
@@ -389,7 +389,7 @@ EachOutLoop1010:
                     Hz2 = UpButtomA
                     LineNOa1 = 2
 
-                    InitDraw31()
+                    DrawRemoteList()
                     PictureBox2.Refresh()
                     Thread.Sleep(200)
 
@@ -405,7 +405,7 @@ EachOutLoop1010:
                     Rt10 = Rt10.Replace(vbCr, "")
                     ChangDir(Rt10, "..")
                     AryFile1.Sort()
-                    ReDim FillerSortby1(AryFile1.Count - 1)
+                    ReDim RemoteMarks(AryFile1.Count - 1)
                     DataLong = 0
                     UpButtomA = 0
                     CountdA1 = 0
@@ -423,7 +423,7 @@ EachOutLoop1010:
 
             End If
 
-            InitDraw31()
+            DrawRemoteList()
 
         Catch ex As Exception
             ShowWaitCursor1()
@@ -438,29 +438,29 @@ EachOutLoop1010:
         If GotNo1 = 0 Then
             CountdA1 = VScrollBar2.Value
             LineNOa1 = 1
-            InitDraw31()
+            DrawRemoteList()
         End If
     End Sub
 
     Private Sub MenuItem34_Click(ByVal sender As Object, _
                                  ByVal e As System.EventArgs) Handles MenuItem34.Click
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        ' Marks every entry; InitDraw31 still shows only files as marked.
-        ReDim FillerSortby1(AryFile1.Count - 1)
+        ' Marks every entry; DrawRemoteList still shows only files as marked.
+        ReDim RemoteMarks(AryFile1.Count - 1)
         For A As Int32 = 0 To AryFile1.Count - 1
-            FillerSortby1(A) = 1
+            RemoteMarks(A) = 1
         Next
         LineNOa1 = 1
-        InitDraw31()
+        DrawRemoteList()
         System.Windows.Forms.Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub MenuItem35_Click(ByVal sender As Object, _
                                  ByVal e As System.EventArgs) Handles MenuItem35.Click
         ' ReDim without Preserve zeroes the array, which clears every mark.
-        ReDim FillerSortby1(AryFile1.Count - 1)
+        ReDim RemoteMarks(AryFile1.Count - 1)
         LineNOa1 = 1
-        InitDraw31()
+        DrawRemoteList()
     End Sub
 
     ''' <summary>
@@ -617,7 +617,7 @@ EachOutLoop1010:
             ' Relists the same directory so the renamed file or new folder appears.
             ChangDir(Rt3, "")
             AryFile1.Sort()
-            ReDim FillerSortby1(AryFile1.Count - 1)
+            ReDim RemoteMarks(AryFile1.Count - 1)
             DataLong = 0
             UpButtomA = 0
             CountdA1 = 0
@@ -625,7 +625,7 @@ EachOutLoop1010:
             Bmp2 = Nothing
             Bmp2 = New System.Drawing.Bitmap(448, 128)
             LineNOa1 = 1
-            InitDraw31()
+            DrawRemoteList()
 
             Panel4.Visible = False
             Panel2.Visible = True
@@ -705,7 +705,7 @@ EachOutLoop1010:
                 ChangDir(T10, "")
 
                 AryFile1.Sort()
-                ReDim FillerSortby1(AryFile1.Count - 1)
+                ReDim RemoteMarks(AryFile1.Count - 1)
                 DataLong = 0
                 UpButtomA = 0
                 CountdA1 = 0
@@ -713,14 +713,14 @@ EachOutLoop1010:
                 Bmp2 = Nothing
                 Bmp2 = New System.Drawing.Bitmap(464, 128)
                 LineNOa1 = 1
-                InitDraw31()
+                DrawRemoteList()
                 Exit Sub
             End If
 
             Thread.Sleep(1000)
             ChangDir(T10, "")
             AryFile1.Sort()
-            ReDim FillerSortby1(AryFile1.Count - 1)
+            ReDim RemoteMarks(AryFile1.Count - 1)
             DataLong = 0
             UpButtomA = 0
             CountdA1 = 0
@@ -728,7 +728,7 @@ EachOutLoop1010:
             Bmp2 = Nothing
             Bmp2 = New System.Drawing.Bitmap(448, 128)
             LineNOa1 = 1
-            InitDraw31()
+            DrawRemoteList()
             Filler = Translate("Transfer successful", LanguageCode)
             MsgBox(Filler, , MsgTitle)
             Me.Text = Rt4

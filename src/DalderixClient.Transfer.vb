@@ -36,12 +36,12 @@ Partial Public Class DalderixClient
         FillerS3 = m_sRemoteHost
         FillerS4 = Translate("Local", LanguageCode)
         AryFile1.Sort()
-        ReDim FillerSortby1(AryFile1.Count - 1)
+        ReDim RemoteMarks(AryFile1.Count - 1)
         CountdA1 = 0
         UpButtomA = 0
         Bmp2 = New Bitmap(448, 128)
         LineNOa1 = 1
-        InitDraw31()
+        DrawRemoteList()
         ReadLocal()
 
         Panel1.Visible = False
@@ -72,7 +72,7 @@ Partial Public Class DalderixClient
         ShowWaitCursor()
         Try
             Refused = 0
-            Dim Names As ArrayList = MarkedFiles(AryFile1, FillerSortby1)
+            Dim Names As ArrayList = MarkedFiles(AryFile1, RemoteMarks)
             If Names.Count = 0 Then
                 NothingMarked()
                 Exit Sub
@@ -102,7 +102,7 @@ Partial Public Class DalderixClient
         ShowWaitCursor()
         Try
             Refused = 0
-            Dim Names As ArrayList = MarkedFiles(AryFile, FillerSortby)
+            Dim Names As ArrayList = MarkedFiles(AryFile, LocalMarks)
             If Names.Count = 0 Then
                 NothingMarked()
                 Exit Sub
@@ -132,7 +132,7 @@ Partial Public Class DalderixClient
         ShowWaitCursor()
         Try
             Refused = 0
-            For Each T1 As String In MarkedFiles(AryFile1, FillerSortby1)
+            For Each T1 As String In MarkedFiles(AryFile1, RemoteMarks)
                 DeleteFile(T1)
             Next
             ListRemote(Rt3)
@@ -181,14 +181,14 @@ Partial Public Class DalderixClient
     Private Sub ListRemote(ByVal Rt3 As String)
         ChangDir(Rt3, "")
         AryFile1.Sort()
-        ReDim FillerSortby1(AryFile1.Count - 1)
+        ReDim RemoteMarks(AryFile1.Count - 1)
         DataLong = 0
         UpButtomA = 0
         CountdA1 = 0
         DataSeqNo = 0
         Bmp2 = New System.Drawing.Bitmap(448, 128)
         LineNOa1 = 1
-        InitDraw31()
+        DrawRemoteList()
     End Sub
 
     Private Sub TransferDone()

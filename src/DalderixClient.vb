@@ -179,7 +179,7 @@ Partial Public Class DalderixClient
     Dim DataSeqNo4 As Int32
     Dim DataLong4 As Int32
     Dim TimeT3 As Integer
-    Dim FillerSortby(), FillerSortby1() As Byte
+    Dim LocalMarks(), RemoteMarks() As Byte
 
     Dim Eclo11 As Int16
     Dim Sr23 As System.IO.StreamReader

@@ -131,10 +131,10 @@ Public Class DataDraw1
 
                 graph1.DrawLine(mPEN, 0, (iEntry * slotno) + 20, WideNO, (iEntry * slotno) + 20)
 
-                If DisPlayNo(index) <> "" Then
+                If LocalRows(index) <> "" Then
 
                     total1 += 1
-                    str4 = DisPlayNo(index)
+                    str4 = LocalRows(index)
 
                     begin1 = 0
                     name = 0
@@ -371,10 +371,10 @@ Public Class DataDraw1
         graph1.DrawLine(mPEN, 0, (iEntry * slotno) + 20 - 0, WideNO, (iEntry * slotno) + 20 - 0)
 
         ' The title bar is painted after the rows, so it covers the 0-20 strip. It shows entry 10
-        ' of DisPlayNo in the last brush colour used.
+        ' of LocalRows in the last brush colour used.
         BackBrush = New SolidBrush(Color.LightGray)
         graph1.FillRectangle(BackBrush, 0, 0, WideNO, 20)
-        graph1.DrawString(DisPlayNo(10), myfont2, myBrush, 0, 1)
+        graph1.DrawString(LocalRows(10), myfont2, myBrush, 0, 1)
         number = thisnumber
 
         ' The field f is disposed here, so nothing else may draw with it after construction.

@@ -1,6 +1,6 @@
 Imports System.Drawing 'for the sake of space
 ''' <summary>
-''' Paints one page of six rows from Module1.DisPlayNo1 onto the shared Module1.Bmp2. It later draws
+''' Paints one page of six rows from Module1.RemoteRows onto the shared Module1.Bmp2. It later draws
 ''' that bitmap at the position set by setLocation.
 ''' </summary>
 Public Class DataDraw2
@@ -47,7 +47,7 @@ Public Class DataDraw2
     Public number As Integer
     ''' <summary>
     ''' Draws rows thisnumber to thisnumber + 5 onto Module1.Bmp2, which must already exist.
-    ''' DisPlayNo1 has indices 0 to 10, so thisnumber may be at most 5. LineNOa1 = 1 clears the area
+    ''' RemoteRows has indices 0 to 10, so thisnumber may be at most 5. LineNOa1 = 1 clears the area
     ''' and draws every row, while LineNOa1 = 2 redraws only rows Hz1 and Hz2.
     ''' </summary>
     Public Sub New(ByVal thisnumber As Integer)
@@ -128,10 +128,10 @@ Public Class DataDraw2
                 gfsf.DrawLine(blackPen, 0, (RowNO1 * looper) + 20 _
                 , Module1.WideNO, (RowNO1 * looper) + 20)
 
-                If Not Module1.DisPlayNo1(Parts1) = "" Then
+                If Not Module1.RemoteRows(Parts1) = "" Then
                     Block1 = Block1 + 1
 
-                    LineX = Module1.DisPlayNo1(Parts1)
+                    LineX = Module1.RemoteRows(Parts1)
 
                     Dim Start1 As Integer
                     Dim End1 As Integer
@@ -338,8 +338,8 @@ Public Class DataDraw2
         , Module1.WideNO, (RowNO1 * looper) + 20 - 1)
         TextBrush2 = New SolidBrush(Color.LightPink)
         gfsf.FillRectangle(TextBrush2, 0, 0, Module1.WideNO, 20)
-        ' The header text is DisPlayNo1(10), drawn with the brush left from the last row drawn.
-        gfsf.DrawString(Module1.DisPlayNo1(10), textFont, TextBrush1, 0, 1)
+        ' The header text is RemoteRows(10), drawn with the brush left from the last row drawn.
+        gfsf.DrawString(Module1.RemoteRows(10), textFont, TextBrush1, 0, 1)
 
         number = thisnumber
         f.Dispose()

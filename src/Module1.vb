@@ -52,10 +52,10 @@ Module Module1
     Public Bmp1 As Bitmap
     Public NoReg As Short
     ''' <summary>
-    ''' Indices 0 to 10. DataDraw2 reads its rows from DisPlayNo1 and its header text from index 10.
+    ''' Indices 0 to 10. DataDraw2 reads its rows from RemoteRows and its header text from index 10.
     ''' </summary>
-    Public DisPlayNo(10) As String
-    Public DisPlayNo1(10) As String
+    Public LocalRows(10) As String
+    Public RemoteRows(10) As String
 
     Public AryFile As ArrayList
     Public AryFile1 As ArrayList

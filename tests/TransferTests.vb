@@ -13,7 +13,7 @@ Public Class TransferTests
             Assert.Same(Form.MainMenu4, Form.Menu)
             Assert.Equal(2, Module1.AryFile1.Count)
             Assert.Equal(0, RowOf(Module1.AryFile1, "dsub"))
-            Assert.StartsWith("127.0.0.1:1/2", Module1.DisPlayNo1(10))
+            Assert.StartsWith("127.0.0.1:1/2", Module1.RemoteRows(10))
             Assert.StartsWith(",127.0.0.1,", File.ReadAllText("Temp/ClientIPAddressData.txt").TrimStart(ChrW(&HFEFF)))
             Form.MenuItem20.PerformClick()
             Assert.True(Form.Panel1.Visible)
