@@ -288,7 +288,6 @@ Loop3:
     Private Sub DrawLocalList()
 
         Dim L8 As Integer
-        Dim Pb1 As PictureBox
         Dim Tg3 As Graphics
         Dim Ri2 As Integer
 
@@ -311,16 +310,11 @@ Loop3:
         WideNO = 448
         SubWideNO = 128
 
-        Dim BpFont12 As Byte
         Dim FillerS0 As String
         Dim FillerS1 As String
         Dim FillerS2 As String
         Dim FillerS3 As String
-        Dim ChSetNo As Int32
-        Dim PrimarySeq As Int64
 
-        Dim RecNo As Integer
-        Dim FillerC12 As String
         Dim FillerC1 As String
         Dim kki1 As Integer
         Dim CopyFillerC3 As String
@@ -440,8 +434,6 @@ Loop3:
         Dim RpX As Integer
         Dim Fpno4 As Integer
         Dim Fpno5 As Integer
-        Dim L8 As Integer
-        Dim FillerStoreWidth As Integer
 
         RpX = e.Y - 20
 
@@ -548,7 +540,6 @@ Loop3:
 loop3:
     End Sub
     Private Sub VScrollBar1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VScrollBar1.ValueChanged
-        Dim L8 As Integer
 
         If GotNo1 = 0 Then
 
@@ -567,7 +558,6 @@ loop3:
     Public Function SavePickListEntry(ByVal ListFile As String, ByVal Entry As String)
 
         Dim Strt3 As String
-        Dim FileLenght As Integer
 
         Strt3 = "," & Entry & ","
 
@@ -638,22 +628,13 @@ Loop3:
     End Sub
     Public Function ReadHost(ByVal Sno As Short) As Short
 
-        Dim Filer1 As String
-        Dim FillerC1 As Byte()
-        Dim lenF1 As Int32
-        Dim EndRead1 As Short
-        Dim AryDir1 As ArrayList
         Dim Strt1 As String
-        Dim Strt2 As String
-        Dim FillerD1 As Date
         Dim L8 As Integer
         Dim L9 As Integer
 
         Dim N1 As Int32
         Dim N2 As Int32
         Dim N3 As Int32
-        Dim N4 As Int32
-        Dim N5 As Int32
 
         Call ShowWaitCursor()
 
@@ -681,11 +662,9 @@ Loop3:
             Dim dirlist() As String = GetDirFileList("*.*")
 
             Dim FileD As String
-            Dim FileC1 As String
             Dim FileC2 As String
             Dim FileC3 As String
             Dim FillerC4 As Byte()
-            Dim lenF2 As Int32
             Dim AryDir2 As ArrayList
             Dim FillerS4 As String
             Dim FillerC7(13) As String

@@ -22,7 +22,6 @@ Partial Public Class DalderixClient
         Dim B As Int32
         Dim C As Int32
         Dim D As Int32
-        Dim E As Int32
         Dim F As Int32
         Dim ItmeObj As String()
 
@@ -170,14 +169,11 @@ EachOutLoop1010:
         Dim B As Int32
 
         Dim MyGraphics As System.Drawing.Graphics
-        Dim C As Int32
-        Dim D As Int32
 
         Dim T1 As String
         Dim T3 As String
         Dim T4 As String
         Dim R1 As Random = New Random
-        Dim ArrayList1 As System.Collections.ArrayList
         Dim T10 As String
         Dim T11 As Int32
 

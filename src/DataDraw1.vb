@@ -49,17 +49,17 @@ Public Class DataDraw1
         Dim strings(55) As String
         Dim arr(20) As String
         Dim newarr(20) As Int16
-        Dim H1, T1, total1 As Integer
+        Dim total1 As Integer
         Dim graph1 As Graphics
         graph1 = Graphics.FromImage(Bmp1)
 
 
-        Dim str1, str2, OldStr1, str4, s4 As String
+        Dim str2, str4 As String
         Dim Arraylist1 As ArrayList
-        Dim i, k1, j1, j2, j3 As Integer
+        Dim j1, j2, j3 As Integer
         Dim mPEN, mPEN1 As Pen
-        Dim myBrush, Brush2, BackBrush As SolidBrush
-        Dim myfont2, OldFont As Font
+        Dim myBrush, BackBrush As SolidBrush
+        Dim myfont2 As Font
         Dim currentindex As Integer
         Dim HZgpFont As New Font("Arial", 9, FontStyle.Regular)
         f = New Font("Arial", 12, FontStyle.Regular)
@@ -83,8 +83,6 @@ Public Class DataDraw1
         info.szDisplayName = New String(Chr(0), 260)
         info.szTypeName = New String(Chr(0), 80)
 
-        Dim BmpBitmap As Bitmap
-        Dim BmpSize As Size
 
         ' On a full redraw the whole bitmap is cleared first. A partial redraw clears only the
         ' rows it repaints.
@@ -111,8 +109,8 @@ Public Class DataDraw1
         slotno = 0
 
         Dim index As Int16
-        Dim name, size1, month, day, year, begin1 As Integer
-        Dim vartemp1, vartemp2, filename, filedir As String
+        Dim name, size1, begin1 As Integer
+        Dim vartemp1, vartemp2, filedir As String
 
         total1 = 0
         ' One screen holds six entries, from thisnumber to thisnumber + 5. Empty entries still get

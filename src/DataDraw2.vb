@@ -53,9 +53,6 @@ Public Class DataDraw2
     Public Sub New(ByVal thisnumber As Integer)
 
         Dim gfsf As System.Drawing.Graphics
-        Dim gfs5 As System.Drawing.Graphics
-        Dim gfs6 As System.Drawing.Rectangle
-        Dim gfs7 As System.Drawing.Rectangle
 
         Dim LineText(55) As String
         Dim LineName(20) As String
@@ -80,7 +77,6 @@ Public Class DataDraw2
         Dim v2 As String
         Dim x1 As String
         Dim Bmp2 As Object
-        Dim abc As System.Drawing.Size
         Bmp2 = New Bitmap(16, 16)
         Dim sizeFont As SizeF
         Dim sizeFont1 As SizeF

@@ -76,12 +76,7 @@ Module Module1
     ''' and the function returns Nothing.
     ''' </summary>
     Public Function Translate(ByVal SeqNoS As String, ByVal SeqNoL As String) As String
-        Dim SeqNoA As String
 
-        Dim FillerCommand As String
-        Dim Columm As Integer
-        Dim LenStart As Integer
-        Dim Loc As Integer
         Dim i As Integer
         Dim LenNo As Integer
         Dim Loc1 As Integer
@@ -94,7 +89,6 @@ Module Module1
         Dim Key1() As Byte
         Dim KeyFrom() As Byte
 
-        Dim SeqName As String
         Dim i1 As Integer
         Dim ir As Integer
         Dim irb As Integer
@@ -102,9 +96,6 @@ Module Module1
         Dim SearchText As String
 
         Dim LenKey1 As Integer
-        Dim LenRead1 As Integer
-        Dim Loc2 As Integer
-        Dim LenMove As Integer
 
 
         Dim zr As Integer
@@ -308,38 +299,20 @@ Module Module1
 
 
         Dim Ln As Integer
-        Dim SeqNoA As String
         Dim ReadInText As String
         Dim ReadInTextB As String
-        Dim FillerCommand As String
-        Dim Columm As Integer
-        Dim LenStart As Integer
         Dim Loc As Integer
-        Dim i As Integer
-        Dim LenNo1 As Integer
-        Dim InWork As String
-        Dim ColumA1 As String
-        Dim CR1() As Byte
-        Dim LF1() As Byte
         Dim Key1() As Byte
-        Dim KeyFrom() As Byte
 
-        Dim SeqName As String
         Dim Read1 As IO.StreamReader
         Dim abmp() As Byte = New Byte(100000) {}
         Dim LenKey1 As Integer
         Dim Start As Integer
-        Dim LenRead1 As Integer
-        Dim End1 As Integer
-        Dim LenMove As Integer
         Dim FromFileS As String
 
-        Dim Loc1 As Integer
         Dim LenNo As String = "0000000000"
 
 
-        Dim Loc2 As Integer
-        Dim Loc3 As Integer
 
         Dim LenFile As Integer
 
