@@ -18,7 +18,7 @@ Partial Public Class DalderixClient
         PortPasv1 = 0
         ' A VB array bound is the upper index, not the length, so this buffer holds 513 bytes,
         ' indices 0 to 512.
-        m_aBuffer = New Byte(512) {}
+        m_aBuffer = New Byte(BLOCK_SIZE) {}
         ' Encoding.ASCII maps only code points 0 to 127, so any other character turns into '?'
         ' when encoded.
         ASCII = Encoding.ASCII

@@ -66,9 +66,9 @@ Public NotInheritable Class MarshalPda
     End Sub
 
     Public Shared Function ReAllocHLocal(ByVal pv As IntPtr, ByVal cb As Integer) As IntPtr
-        ' Flag 2 is LMEM_MOVEABLE, so the block may move. After the call, only the returned
+        ' LMEM_MOVEABLE lets the block move. After the call, only the returned
         ' pointer is valid.
-        Dim result As IntPtr = WinApi.LocalReAlloc(pv, cb, 2)
+        Dim result As IntPtr = WinApi.LocalReAlloc(pv, cb, WinApi.LMEM_MOVEABLE)
         If result.ToInt32 = 0 Then
             Throw New OutOfMemoryException
         End If
