@@ -69,13 +69,13 @@ Module Module1
     Public Const EIM_NUMBERS As Integer = 2
 
     ''' <summary>
-    ''' Looks up SeqNoS in Data\DalderixFTPTranslate.txt and returns the text stored for it. SeqNoS
-    ''' comes back unchanged when SeqNoL is Nothing, when no key matches, or when no text is found.
+    ''' Looks up Word in Data\DalderixFTPTranslate.txt and returns the text stored for it. Word
+    ''' comes back unchanged when Language is Nothing, when no key matches, or when no text is found.
     ''' As a side effect it sets OpenDataDir and creates the Temp, Tracking, Server and Data folders
     ''' beside the executable. If anything throws, the error is shown in a message box titled MsgTitle
     ''' and the function returns Nothing.
     ''' </summary>
-    Public Function Translate(ByVal SeqNoS As String, ByVal SeqNoL As String) As String
+    Public Function Translate(ByVal Word As String, ByVal Language As String) As String
 
         Dim i As Integer
         Dim LenNo As Integer
@@ -113,8 +113,8 @@ Module Module1
 
 
         Try
-            If SeqNoL Is Nothing Then
-                Return SeqNoS
+            If Language Is Nothing Then
+                Return Word
             End If
 
             CR1 = System.Text.Encoding.UTF8.GetBytes(vbCr)
@@ -151,7 +151,7 @@ Module Module1
             End If
 
             ' Keys are matched in lower case, so keys in the file must be written in lower case.
-            InWork = SeqNoS.ToLower
+            InWork = Word.ToLower
             SearchText = "#" & InWork & "~"
 
 
@@ -241,10 +241,10 @@ Module Module1
                             Read1 = New IO.StreamReader(FromFileS1, System.Text.Encoding.UTF8)
                             Read1.BaseStream.Position = zr + 1
                             zValue = Read1.ReadLine.ToString
-                            ' The value is the text between the last "~" before SeqNoL and SeqNoL
-                            ' itself. With SearchText "#abc~" and SeqNoL "|fr", the line
-                            ' "#abc~Bonjour|fr" yields "Bonjour".
-                            LenNo = zValue.IndexOf(SeqNoL)
+                            ' The value is the text between the last "~" before Language and Language
+                            ' itself. With SearchText "#abc~" and Language "(F)", the line
+                            ' "#abc~Hello(E)~Bonjour(F)" yields "Bonjour".
+                            LenNo = zValue.IndexOf(Language)
 
                             If LenNo > 0 Then
                                 zr2 = zValue.LastIndexOf("~", LenNo)
@@ -256,12 +256,12 @@ Module Module1
 
                                 Else
                                     Read1.Close()
-                                    Return SeqNoS
+                                    Return Word
 
                                 End If
                             Else
                                 Read1.Close()
-                                Return SeqNoS
+                                Return Word
                             End If
                         End If
                     Else
@@ -280,7 +280,7 @@ Module Module1
             Loop While irb < ir
             Read1.Close()
             abmp = Nothing
-            Return SeqNoS
+            Return Word
         Catch ex As Exception
             MsgBox(ex.ToString, , MsgTitle)
         End Try
