@@ -199,7 +199,7 @@ Loop3:
         ' Entries are strings "<type><name>^<date>^<size>^^" with type "d" for folders and "f"
         ' for files, so sorting puts folders before files.
         Dim CurrentDirectory As New System.IO.DirectoryInfo("\")
-        FillerDir = "\"
+        LocalDir = "\"
 
         Dim dir As System.IO.DirectoryInfo
         For Each dir In CurrentDirectory.GetDirectories("*")
@@ -244,7 +244,7 @@ Loop3:
     Public Function OpenDir(ByVal Rs1 As String)
 
         Call ShowWaitCursor()
-        FillerDir = Rs1
+        LocalDir = Rs1
         AryFile = New ArrayList
         Dim Directory As New System.IO.DirectoryInfo(Rs1)
 
@@ -321,12 +321,12 @@ Loop3:
 
         If AryFile.Count > 0 Then
 
-            ' GotNo1 = 1 makes the ValueChanged handler ignore the value set here, so
+            ' SettingScroll = 1 makes the ValueChanged handler ignore the value set here, so
             ' redrawing does not start another redraw.
-            GotNo1 = 1
+            SettingScroll = 1
             VScrollBar1.Maximum = AryFile.Count - 1
             VScrollBar1.Value = Countd1
-            GotNo1 = 0
+            SettingScroll = 0
             VScrollBar1.BringToFront()
 
             FillerC1 = CStr(AryFile.Item(Countd1))
@@ -352,7 +352,7 @@ Loop3:
                 ' The '+' terms are added before '&' joins text, so the counter shows the
                 ' 1-based position, for example Countd1 2 and UpButtom 1 give "4/" and the
                 ' total.
-                LocalRows(10) = FillerS4 & ":" & Countd1 + 1 & "/" & AryFile.Count
+                LocalRows(10) = LocalTitle & ":" & Countd1 + 1 & "/" & AryFile.Count
                 CopyFillerC3 = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^")))
             Else
                 LocalRows(L8) = "W^" & FillerS1 & "^"
@@ -360,16 +360,16 @@ Loop3:
             End If
 
         Else
-            GotNo1 = 1
+            SettingScroll = 1
             VScrollBar1.Maximum = 0
             VScrollBar1.Value = Countd1
-            GotNo1 = 0
+            SettingScroll = 0
             VScrollBar1.BringToFront()
             FillerC1 = ""
             LocalRows(L8) = ""
             FillerSeqNotext = ""
             EditFillerText = FillerC1
-            LocalRows(10) = FillerS4 & ":0/" & AryFile.Count
+            LocalRows(10) = LocalTitle & ":0/" & AryFile.Count
         End If
 
 
@@ -400,7 +400,7 @@ Loop3:
                     LocalRows(L8) = "B^" & FillerS1 & "^"
                     FillerSeqNotext = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^") + 1))
                     EditFillerText = FillerC1
-                    LocalRows(10) = FillerS4 & ":" & Countd1 + 1 + UpButtom & "/" & AryFile.Count
+                    LocalRows(10) = LocalTitle & ":" & Countd1 + 1 + UpButtom & "/" & AryFile.Count
                     CopyFillerC3 = Trim(FillerC1.Substring(0, FillerC1.IndexOf("^")))
 
                 Else
@@ -541,7 +541,7 @@ loop3:
     End Sub
     Private Sub VScrollBar1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VScrollBar1.ValueChanged
 
-        If GotNo1 = 0 Then
+        If SettingScroll = 0 Then
 
 
             ' Scrolling moves the first shown entry; the highlight keeps the same screen row.

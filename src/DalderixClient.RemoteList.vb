@@ -193,13 +193,13 @@ EachOutLoop1010:
         WideNO = 448
         SubWideNO = 128
 
-        ' GotNo1 = 1 while the scrollbar is set keeps VScrollBar2_ValueChanged from calling
+        ' SettingScroll = 1 while the scrollbar is set keeps VScrollBar2_ValueChanged from calling
         ' back into this method.
         If AryFile1.Count > 0 Then
-            GotNo1 = 1
+            SettingScroll = 1
             Me.VScrollBar2.Maximum = AryFile1.Count - 1
             Me.VScrollBar2.Value = CountdA1
-            GotNo1 = 0
+            SettingScroll = 0
             VScrollBar2.BringToFront()
             T10 = AryFile1(CountdA1)
             T3 = T10
@@ -222,22 +222,22 @@ EachOutLoop1010:
                 RemoteRows(A) = "B^" & T3 & "^"
                 FillerSeqNotext = Trim(T10.Substring(0, T10.IndexOf("^") + 1))
                 EditFillerText1 = T10
-                RemoteRows(10) = FillerS3 & ":" & (CountdA1 + 1).ToString & "/" & AryFile1.Count.ToString
+                RemoteRows(10) = RemoteTitle & ":" & (CountdA1 + 1).ToString & "/" & AryFile1.Count.ToString
                 T4 = Trim(T10.Substring(0, T10.IndexOf("^")))
             Else
                 RemoteRows(A) = "W^" & T3 & "^"
             End If
         Else
-            GotNo1 = 1
+            SettingScroll = 1
             Me.VScrollBar2.Maximum = 0
             Me.VScrollBar2.Value = CountdA1
-            GotNo1 = 0
+            SettingScroll = 0
             VScrollBar2.BringToFront()
             T10 = ""
             RemoteRows(A) = ""
             FillerSeqNotext = ""
             EditFillerText1 = T10
-            RemoteRows(10) = FillerS3 & ":" & "0/" & AryFile1.Count.ToString
+            RemoteRows(10) = RemoteTitle & ":" & "0/" & AryFile1.Count.ToString
         End If
 
 
@@ -272,7 +272,7 @@ EachOutLoop1010:
                     RemoteRows(A) = "B^" & T3 & "^"
                     FillerSeqNotext = Trim(T10.Substring(0, T10.IndexOf("^") + 1))
                     EditFillerText1 = T10
-                    RemoteRows(10) = FillerS3 & ":" & (CountdA1 + 1 + UpButtomA).ToString & "/" & AryFile1.Count.ToString
+                    RemoteRows(10) = RemoteTitle & ":" & (CountdA1 + 1 + UpButtomA).ToString & "/" & AryFile1.Count.ToString
                     T4 = Trim(T10.Substring(0, T10.IndexOf("^")))
                 Else
                     RemoteRows(A) = "W^" & T3 & "^"
@@ -431,7 +431,7 @@ EachOutLoop1010:
 
     Private Sub VScrollBar2_ValueChanged(ByVal sender As Object, _
                                          ByVal e As System.EventArgs) Handles VScrollBar2.ValueChanged
-        If GotNo1 = 0 Then
+        If SettingScroll = 0 Then
             CountdA1 = VScrollBar2.Value
             LineNOa1 = 1
             DrawRemoteList()

@@ -69,7 +69,7 @@ Partial Public Class DalderixClient
             System.IO.Directory.CreateDirectory(OpenDataDirData)
         End If
 
-        FillerDir = OpenDataDirTemp
+        LocalDir = OpenDataDirTemp
         Dim file As System.IO.StreamWriter
         Dim filedir As StreamReader
         Dim tmptext As String

@@ -33,8 +33,8 @@ Partial Public Class DalderixClient
         SavePickListEntry(OpenDataDirTemp & "\ClientUserIDData.txt", TextBox3.Text)
         SavePickListEntry(OpenDataDirTemp & "\ClientPasswordData.txt", TextBox4.Text)
 
-        FillerS3 = m_sRemoteHost
-        FillerS4 = Translate("Local", LanguageCode)
+        RemoteTitle = m_sRemoteHost
+        LocalTitle = Translate("Local", LanguageCode)
         AryFile1.Sort()
         ReDim RemoteMarks(AryFile1.Count - 1)
         CountdA1 = 0
@@ -66,7 +66,7 @@ Partial Public Class DalderixClient
     End Sub
 
     ''' <summary>
-    ''' Download: every marked remote file goes into the current local folder FillerDir.
+    ''' Download: every marked remote file goes into the current local folder LocalDir.
     ''' </summary>
     Private Sub MenuItem24_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
         ShowWaitCursor()
@@ -78,12 +78,12 @@ Partial Public Class DalderixClient
                 Exit Sub
             End If
             For Each T1 As String In Names
-                TransferFile("RETR " & T1, FillerDir.TrimEnd("\"c) & "\" & T1, False)
+                TransferFile("RETR " & T1, LocalDir.TrimEnd("\"c) & "\" & T1, False)
             Next
-            If FillerDir = "\" Then
+            If LocalDir = "\" Then
                 ReadLocal()
             Else
-                OpenDir(FillerDir)
+                OpenDir(LocalDir)
             End If
             TransferDone()
         Catch ex As Exception
@@ -112,7 +112,7 @@ Partial Public Class DalderixClient
                 If UnixServer = 1 Then
                     T3 = T3.Replace("\", "/")
                 End If
-                TransferFile("STOR " & T3, FillerDir.TrimEnd("\"c) & "\" & T1, True)
+                TransferFile("STOR " & T3, LocalDir.TrimEnd("\"c) & "\" & T1, True)
             Next
             ListRemote(Rt3)
             TransferDone()

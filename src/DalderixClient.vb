@@ -116,7 +116,7 @@ Partial Public Class DalderixClient
     Dim FillerMeText As String
     Dim TimeOutFile As String
     Dim FillerSeq As String
-    Dim FillerS3 As String
+    Dim RemoteTitle As String
     Dim FillerSort, FillerSort1, FillerSort2 As String
     Dim FillerSeqSearch As String
     Dim Tab2, Tab21 As Integer
@@ -146,7 +146,7 @@ Partial Public Class DalderixClient
     Dim XRate As Double
     Dim YRate
 
-    Dim GotNo1 As Int16
+    Dim SettingScroll As Int16
     Dim SendNo As Int16
 
     Dim OpenTextDir1a, OpenTextDir1b As String
@@ -154,10 +154,10 @@ Partial Public Class DalderixClient
     Dim ErrorST As String
     Dim MessageBody As String
     Dim FillerDirName As String
-    Dim FillerDir As String
+    Dim LocalDir As String
     Dim FillerDir0 As String
     Dim FillerDir1, FillerDir1a, FillerDir1b As String
-    Dim FillerS4 As String
+    Dim LocalTitle As String
     Dim DirS2 As String
     Dim DirS0 As String
     Dim EditFillerText As String
