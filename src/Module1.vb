@@ -313,7 +313,6 @@ Module Module1
         Dim LenNo As String = "0000000000"
 
 
-
         Dim LenFile As Integer
 
         FromFileS = FileS
